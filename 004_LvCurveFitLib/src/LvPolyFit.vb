@@ -1,0 +1,89 @@
+Public MustInherit Class LvPolyFit
+    Inherits LvCurveFit
+#Region "DECLARATIONS"
+    Protected _k() As Double = New Double(3) {}
+    Protected _order As UShort = 0
+#End Region
+
+    Public Overrides MustOverride Sub Fit()
+    Public Overrides MustOverride ReadOnly Property FitMethod As Enum_FIT_TYPE
+
+#Region "CONSTRUCTION"
+    Public Sub New(x() As Double, y() As Double, sensorCapacity As Double)
+        MyBase.New(x, y, sensorCapacity)
+        ' _order is still 0 here because subclasses set it only after this constructor returns, so
+        ' only _k(0) is cleared; the other entries are already zero.
+        For i As Int16 = _order To 0 Step -1
+            _k(i) = 0
+        Next
+    End Sub
+
+    Public Sub New(x As List(Of Double), y As List(Of Double), sensorCapacity As Double)
+        MyBase.New(x, y, sensorCapacity)
+        For i As Int16 = _order To 0 Step -1
+            _k(i) = 0
+        Next
+    End Sub
+#End Region
+
+#Region "FUNCTIONS"
+    Public Function Coeff(index As UShort) As Double
+        Return _k(index)
+    End Function
+
+
+    ''' <summary>
+    ''' Horner form. Order 2 with k = 1, 2, 3 at x = 2 gives 1 + 2*(2 + 2*3) = 17. Any order outside
+    ''' 1 to 3 returns 0.
+    ''' </summary>
+    Overrides Function y(x As Double) As Double
+        Dim yf As Double
+        Select Case _order
+            Case 1
+                yf = _k(0) + (_k(1) * x)
+            Case 2
+                yf = _k(0) + x * (_k(1) + x * _k(2))
+            Case 3
+                yf = _k(0) + x * (_k(1) + x * (_k(2) + x * _k(3)))
+        End Select
+        Return yf
+    End Function
+
+    ''' <summary>
+    ''' Ratio of the fitted values' spread about the y mean to the data's spread about it. If every
+    ''' y is equal, the denominator is zero and the result is not finite.
+    ''' </summary>
+    Overrides Function RSquared() As Double
+
+        Dim yMean As Double
+        Dim xMean As Double
+        Dim sumXs = 0.0
+        Dim sumYs = 0.0
+        Dim sumSquareOfDiffFromMean = 0.0
+        Dim sumSquareOfDiffFromBestFit = 0.0
+        Dim YSqOfDiffBetweenYEstAndYData As Double
+
+        For i As UShort = LBound(_x) To UBound(_x)
+            sumXs += _x(i)
+            sumYs += _y(i)
+        Next
+        yMean = sumYs / _x.Length
+        xMean = sumXs / _x.Length
+        For i As UShort = LBound(_x) To UBound(_x)
+            sumSquareOfDiffFromMean += Math.Pow((_y(i) - yMean), 2)
+            YSqOfDiffBetweenYEstAndYData = y(_x(i))
+            sumSquareOfDiffFromBestFit += Math.Pow((YSqOfDiffBetweenYEstAndYData - yMean), 2)
+        Next
+        Return sumSquareOfDiffFromBestFit / sumSquareOfDiffFromMean
+    End Function
+
+#End Region
+
+    ReadOnly Property Order As Integer
+        Get
+            Return _order
+        End Get
+    End Property
+
+
+End Class
