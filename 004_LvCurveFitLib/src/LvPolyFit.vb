@@ -27,6 +27,29 @@ Public MustInherit Class LvPolyFit
 #End Region
 
 #Region "FUNCTIONS"
+    ''' <summary>
+    ''' Least-squares polynomial of order _order through the points, lowest power first in _k.
+    ''' </summary>
+    Protected Sub FitLeastSquares()
+        Dim values = MathNet.Numerics.LinearAlgebra.Matrix.CreateMatrixData(_x.Length, _order + 1)
+        For i As Integer = 0 To _x.Length - 1
+            values(i)(0) = 1
+            For j As Integer = 1 To _order
+                values(i)(j) = values(i)(j - 1) * _x(i)
+            Next
+        Next
+        Try
+            Dim solution = New MathNet.Numerics.LinearAlgebra.Matrix(values).Solve(New MathNet.Numerics.LinearAlgebra.Matrix(_y, _y.Length))
+            Dim kValues As Double() = solution.GetColumnVector(0)
+            For i As Integer = 0 To _order
+                _k(i) = kValues(i)
+            Next
+            _isFitted = True
+        Catch e As Exception
+            _isFitted = False
+        End Try
+    End Sub
+
     Public Function Coeff(index As UShort) As Double
         Return _k(index)
     End Function
