@@ -111,18 +111,24 @@ Public Class SerialPort
         End While
     End Sub
 
-    ''' <summary>Raises DataReceived, one at a time, while new bytes have come and ReceivedBytesThreshold of them wait.</summary>
+    ''' <summary>Raises DataReceived, one at a time, while ReceivedBytesThreshold bytes wait and new ones have
+    ''' come or the last handler took some (on a real port a reply arrives a few bytes at a time).</summary>
     Private Sub RaiseLoop()
         Dim args = CType(Activator.CreateInstance(GetType(SerialDataReceivedEventArgs), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic,
                                                   Nothing, New Object() {SerialData.Chars}, Nothing), SerialDataReceivedEventArgs)
+        Dim took As Boolean
         While _open
+            Dim before As Integer
             SyncLock _in
-                While _open AndAlso Not (_fresh AndAlso _in.Count >= ReceivedBytesThreshold)
+                While _open AndAlso Not ((_fresh OrElse took) AndAlso _in.Count >= ReceivedBytesThreshold)
                     Monitor.Wait(_in, 100)
                 End While
                 _fresh = False
+                before = _in.Count
             End SyncLock
-            If _open Then RaiseEvent DataReceived(Me, args)
+            If Not _open Then Return
+            RaiseEvent DataReceived(Me, args)
+            took = BytesToRead < before
         End While
     End Sub
 

@@ -1,0 +1,22 @@
+' Simulated device, not a real one: reads what the port sends on standard input and writes its
+' answers to standard output (stubs/simulate.sh puts it behind a pseudo-terminal).
+' Arguments: MODEL [LOADFILE].
+Public Module Program
+    Public Function Main(args As String()) As Integer
+        Dim device As Device = Device.Create(args(0))
+        If device Is Nothing Then Console.Error.WriteLine("unknown model " & args(0)) : Return 1
+        If args.Length > 1 Then device.LoadFile = args(1)
+        Dim input = Console.OpenStandardInput()
+        Dim output = Console.OpenStandardOutput()
+        Do
+            Dim b = input.ReadByte()
+            If b < 0 Then Return 0
+            Dim answer = device.Receive(ChrW(b))
+            If answer <> "" Then
+                Dim bytes = Text.Encoding.ASCII.GetBytes(answer)
+                output.Write(bytes, 0, bytes.Length)
+                output.Flush()
+            End If
+        Loop
+    End Function
+End Module
