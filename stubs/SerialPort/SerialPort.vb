@@ -6,7 +6,7 @@
 Imports System.Runtime.InteropServices
 
 Public Class SerialPort
-    Public Const InfiniteTimeout As Integer = -1
+    Private Const InfiniteTimeout As Integer = -1
 
     Public Property PortName As String = "COM1"
     Public Property BaudRate As Integer = 9600
@@ -18,7 +18,6 @@ Public Class SerialPort
     Public Property DiscardNull As Boolean
     Public Property ReadTimeout As Integer = InfiniteTimeout
     Public Property WriteTimeout As Integer = InfiniteTimeout
-    Public Property NewLine As String = vbLf
     Public Property ReceivedBytesThreshold As Integer = 1
 
     Public Event DataReceived As SerialDataReceivedEventHandler
@@ -163,7 +162,7 @@ Public Class SerialPort
     End Function
 
     Public Function ReadLine() As String
-        Return ReadTo(NewLine)
+        Return ReadTo(vbLf)
     End Function
 
     Public Function ReadExisting() As String
