@@ -8,6 +8,8 @@ Public Module Program
         If args.Length > 1 Then device.LoadFile = args(1)
         Dim input = Console.OpenStandardInput()
         Dim output = Console.OpenStandardOutput()
+        ' A load file that is there tells that the device answers.
+        If device.LoadFile <> "" AndAlso Not IO.File.Exists(device.LoadFile) Then IO.File.WriteAllText(device.LoadFile, "0")
         Do
             Dim b = input.ReadByte()
             If b < 0 Then Return 0

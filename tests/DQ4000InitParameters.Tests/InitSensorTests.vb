@@ -8,9 +8,9 @@ Public Class InitSensorTests
         Return form
     End Function
 
-    Private Shared Sub Pump(ms As Integer)
+    Private Shared Sub Pump(ms As Integer, Optional done As Func(Of Boolean) = Nothing)
         Dim until = DateTime.Now.AddMilliseconds(ms)
-        While DateTime.Now < until
+        While DateTime.Now < until AndAlso (done Is Nothing OrElse Not done())
             Application.DoEvents()
             Thread.Sleep(20)
         End While
@@ -32,7 +32,7 @@ Public Class InitSensorTests
             form.cmdOpen.PerformClick()
             Assert.Equal("Port opened", form.lblMessage.Text)
             form.cmdWrite.PerformClick()
-            Pump(300)
+            Pump(10000, Function() Shown(form.txtRead).Length >= 2)
             ' Only the read-backs answer with more than an acknowledgement.
             Assert.Equal({"1000", "DQ4000-0001"}, Shown(form.txtRead))
             form.cmdClose.PerformClick()
@@ -41,7 +41,7 @@ Public Class InitSensorTests
             ' What the device kept: every line but the comments, the PAUSE and the reads.
             form.txtWrite.Text = "?"
             form.cmdOWC.PerformClick()
-            Pump(300)
+            Pump(10000, Function() Shown(form.txtRead).Length >= 9)
             Assert.Equal({"DQ4000", "CS1 DQ4000-0001", "CS0 SKU-100", "CLC 1000", "CCA 0.0000000E0", "CCB 0.0000000E0",
                           "CCC 1.0000000E0", "CCD 0.0000000E0", "FIT C"}, Shown(form.txtRead))
             Assert.True(form.cmdOpen.Enabled)

@@ -19,8 +19,9 @@ Public NotInheritable Class SimulatedDevice
         PortName = "/dev/ttyUSBsim" & id
         LoadFile = Path.Combine(Path.GetTempPath(), "sim" & id & ".load")
         _socat = Process.Start(New ProcessStartInfo(Path.Combine(Root, "stubs", "simulate.sh"), $"{PortName} {model} {LoadFile}") With {.UseShellExecute = False})
+        File.Delete(LoadFile)
         Dim deadline = DateTime.Now.AddSeconds(20)
-        While Not File.Exists(PortName)
+        While Not (File.Exists(PortName) AndAlso File.Exists(LoadFile))
             If _socat.HasExited OrElse DateTime.Now > deadline Then Throw New IOException("simulator did not start on " & PortName)
             Threading.Thread.Sleep(50)
         End While
