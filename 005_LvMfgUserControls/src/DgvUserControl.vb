@@ -92,7 +92,7 @@ Public Class DgvUserControl
             Dim style As Font = .DefaultCellStyle.Font
             style = New Font(style, FontStyle.Bold)
             .Columns("AppliedLoad").DefaultCellStyle.Font = style
-            .Columns("cc").ReadOnly = False
+            .Columns("CC").ReadOnly = False
 
         End With
     End Sub

@@ -989,6 +989,8 @@ Public Class calibrateUserControl
         TimerIpc.Tag = "0"
     End Sub
     Private Sub TimerIpc_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerIpc.Tick
+        ' Idle ticks leave the overwrite prompt on; only a remote request turns it off.
+        If CStr(TimerIpc.Tag) = "-1" Then Exit Sub
         _confirmOverwrite = False
         Dim i As Short = CType(Val(TimerIpc.Tag), Short)
         ' Reset before acting, so each request is performed once.
