@@ -124,7 +124,7 @@ Public Class ControlTests
 
     <Fact>
     Public Sub ServingControlAsksBeforeOverwritingButRemoteReadsAndTaresDoNot()
-        Threading.Thread.Sleep(300)
+        Threading.Thread.Sleep(300) ' idle ticks of its IPC timer must leave the prompt on
         OnUi(Sub()
                  Watched(Host)
                  Host(1) = "40" : Host.CC(1) = "1500" : Host.CC(3) = "1"
