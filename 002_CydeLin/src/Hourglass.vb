@@ -1,4 +1,4 @@
-Public Class Hourglass
+Partial Public Class Hourglass
     Private Shared _counter As UInt32 = 0
 
     Sub New()

@@ -32,7 +32,13 @@ Public Class frmSplash
     Private Sub ScanPorts()
         ' Subscribed before Instance() so progress from the first scan reaches the label.
         AddHandler clsLsDevices.PortScanning, AddressOf gLsDevices__PortScanning
-        gLsDevices_ = clsLsDevices.Instance()
+        ' The scan runs beside this thread, which repaints the progress label until it ends (a
+        ' blocked Join paints nothing under Mono).
+        Dim scan As New System.Threading.Thread(Sub() gLsDevices_ = clsLsDevices.Instance())
+        scan.Start()
+        Do Until scan.Join(50)
+            System.Windows.Forms.Application.DoEvents()
+        Loop
 
         Try
             Do

@@ -1,8 +1,8 @@
-Module Hourglass
+Partial Class Hourglass
 
-    Dim iCount_ As Short
+    Shared iCount_ As Short
 
-    Sub ShowHourglass()
+    Shared Sub ShowHourglass()
 
         Cursor.Current = Cursors.WaitCursor
         iCount_ = iCount_ + 1
@@ -12,7 +12,7 @@ Module Hourglass
     ''' <summary>
     ''' The cursor resets only once releases match shows, or when force clears the count.
     ''' </summary>
-    Sub ReleaseHourglass(Optional ByVal force As Boolean = False)
+    Shared Sub ReleaseHourglass(Optional ByVal force As Boolean = False)
         If force Then
             iCount_ = 0
         Else
@@ -23,4 +23,4 @@ Module Hourglass
         End If
     End Sub
 
-End Module
+End Class

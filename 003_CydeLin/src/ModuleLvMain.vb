@@ -8,6 +8,7 @@ Module ModuleLvMain
     Public _gDiRefContainer As Di1000Container                          ' Di1000Container instance used if using DI-100 reference device
     Public gLsDevices_ As clsLsDevices                                 ' Port instance contains list of all active devices
     Public _gStayHealthyMode As Boolean = False                         ' If the program will connect to equipment
+    Public ReadOnly _gProductTitle As String = My.Application.Info.Title ' Title shown by the splash
 
     ''' <summary>
     ''' The main entry point for running calibration routines
@@ -19,6 +20,36 @@ Module ModuleLvMain
         ' calibration form ends Application.Run and the program.
         frmSplash.ShowDialog()
         Application.Run(New frmCustomeriLoadCal)
+    End Sub
+
+    ''' <summary>
+    ''' Blinks the control red twice with a beep, then focuses it for correction.
+    ''' </summary>
+    Public Sub FlashControl(ByVal ctl As Control)
+        Try
+            Dim col As Color = ctl.BackColor
+            My.Computer.Audio.PlaySystemSound(System.Media.SystemSounds.Beep)
+            ctl.BackColor = Color.Red
+            ctl.Refresh()
+            System.Threading.Thread.Sleep(300)
+            ctl.BackColor = col
+            ctl.Refresh()
+            System.Threading.Thread.Sleep(300)
+            ctl.BackColor = Color.Red
+            ctl.Refresh()
+            System.Threading.Thread.Sleep(300)
+            ctl.BackColor = col
+            ctl.Focus()
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Public Sub ShowWarningMessage(ByVal message As String)
+        MsgBox(message, MsgBoxStyle.Exclamation)
+    End Sub
+
+    Public Sub ShowInfoMessage(ByVal message As String)
+        MsgBox(message, MsgBoxStyle.Information)
     End Sub
 
     ''' <summary>

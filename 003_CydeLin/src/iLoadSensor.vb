@@ -76,14 +76,14 @@ Public Class iLoadSensor
     Protected _sensorName As String
     Protected _sku As String
     ''' <summary>
-    ''' Number of readings per synchronous average and the window passed to every clsExpWMA. It must
+    ''' Number of readings per synchronous average and the window passed to every clsWeightedMovingAverage. It must
     ''' be at least 1, because GetCalibrationCounts and ReadO0W1 return when their counter equals it
     ''' and the counter starts at 1.
     ''' </summary>
     Protected _readingsToAverage As UInt16 = 5
     Private portName_ As String
-    Public w0Avg As clsExpWMA
-    Public s0Avg(3) As clsExpWMA
+    Public w0Avg As clsWeightedMovingAverage
+    Public s0Avg(3) As clsWeightedMovingAverage
     ''' <summary>
     ''' Reply fields are split on S, A, CR, LF, tab, space and NUL, so letter markers between
     ''' numbers act as separators.
@@ -396,10 +396,10 @@ gotIt:
             End If
             ' The load averager gets capacity / 100 as its second argument: 0.1 for the default
             ' capacity of 10, and 0 when SLC came back empty. The count averagers always get 10.0.
-            w0Avg = New clsExpWMA(_readingsToAverage, _loadCapacity / 100.0)
+            w0Avg = New clsWeightedMovingAverage(_readingsToAverage, _loadCapacity / 100.0)
             Dim i As Byte
             For i = 0 To 3
-                s0Avg(i) = New clsExpWMA(_readingsToAverage, 10.0)
+                s0Avg(i) = New clsWeightedMovingAverage(_readingsToAverage, 10.0)
             Next i
         Catch ex As Exception
             Throw ex
@@ -798,7 +798,7 @@ gotIt:
                     Dim n As UShort = calset.PointCount
                     For i As UShort = 0 To CUShort(n - 1)
                         burnList.Add(String.Format("C{0} {1}", i.ToString("00"), calset.CC(i).ToString("0")))
-                        burnList.Add(String.Format("L{0} {1}", i.ToString("00"), calset.Load(i).ToString))
+                        burnList.Add(String.Format("L{0} {1}", i.ToString("00"), calset.AppliedLoad(i).ToString))
                     Next
                     burnList.Add("CNP " & n.ToString)
 
@@ -993,7 +993,7 @@ gotIt:
         _noOfReadings = 0
         ' The load averager is rebuilt rather than reset so it picks up a capacity changed since
         ' the last query.
-        w0Avg = New clsExpWMA(_readingsToAverage, _loadCapacity / 100.0)
+        w0Avg = New clsWeightedMovingAverage(_readingsToAverage, _loadCapacity / 100.0)
         Dim i As Byte
 
         For i = 0 To 3
@@ -1203,10 +1203,10 @@ gotIt:
         End Get
         Set(ByVal value As Short)
             _readingsToAverage = CUShort(value)
-            w0Avg = New clsExpWMA(_readingsToAverage, _loadCapacity / 100.0)
+            w0Avg = New clsWeightedMovingAverage(_readingsToAverage, _loadCapacity / 100.0)
             Dim i As Byte
             For i = 0 To 3
-                s0Avg(i) = New clsExpWMA(_readingsToAverage, 10.0)
+                s0Avg(i) = New clsWeightedMovingAverage(_readingsToAverage, 10.0)
             Next i
         End Set
     End Property

@@ -11,8 +11,8 @@ Public MustInherit Class Device
 
     Public Shared Function Create(model As String) As Device
         Select Case model.ToUpperInvariant()
-            Case "DQ4000" : Return New Dq4000()
-            Case Else : Return Nothing
+            Case "DQ4000" : Return New Dq4000Cell()
+            Case Else : Return ILoad.Create(model)
         End Select
     End Function
 

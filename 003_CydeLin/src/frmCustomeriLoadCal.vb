@@ -1,0 +1,3 @@
+Public Class frmCustomeriLoadCal
+    Inherits System.Windows.Forms.Form
+End Class
