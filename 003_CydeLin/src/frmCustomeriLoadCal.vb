@@ -1,6 +1,5 @@
 Option Compare Text
 Imports LvCurveFitLib
-Imports LvMfgUserControls
 
 ''' <summary>
 ''' Main window. It opens one of the sensors found at start-up as an iLoadSensor, or as a clsDQ4000
@@ -133,9 +132,19 @@ Public Class frmCustomeriLoadCal
     End Function
     Private Shared Function Btn(text As String, handler As EventHandler) As Button
         Dim b As New Button With {.Text = text, .AutoSize = True}
-        AddHandler b.Click, handler
+        AddHandler b.Click, Sub(s, e) Run(Sub() handler(s, e))
         Return b
     End Function
+    ''' <summary>
+    ''' Runs a job of a click; an error that it throws is shown with the message it carries.
+    ''' </summary>
+    Private Shared Sub Run(job As Action)
+        Try
+            job()
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+        End Try
+    End Sub
     Private Shared Function Lbl(text As String) As Label
         Return New Label With {.Text = text, .AutoSize = True, .Anchor = AnchorStyles.Left}
     End Function
@@ -186,7 +195,10 @@ Public Class frmCustomeriLoadCal
 #End Region
 
 #Region "Calibration"
-    Friend Sub calCtl_Read_Click(index As UInt16, shiftKeyDown As Boolean) Handles calCtl.Read_Click
+    Private Sub calCtl_Read_Click(index As UInt16, shiftKeyDown As Boolean) Handles calCtl.Read_Click
+        Run(Sub() ReadCalibrationPoint(index))
+    End Sub
+    Friend Sub ReadCalibrationPoint(index As UInt16)
         ShowCounts(calCtl, index, _sensor.GetCalibrationCounts())
     End Sub
     Private Sub ShowCounts(grid As calibrateUserControl, index As UInt16, counts() As Double)
@@ -268,7 +280,10 @@ Public Class frmCustomeriLoadCal
     ''' Row 0 tares the sensor first. Every row then takes counts, the sensor's load as W(hardware)
     ''' and the computed calibration's load from the counts as W(software).
     ''' </summary>
-    Friend Sub verCtl_Read_Click(index As UInt16, shiftKeyDown As Boolean) Handles verCtl.Read_Click
+    Private Sub verCtl_Read_Click(index As UInt16, shiftKeyDown As Boolean) Handles verCtl.Read_Click
+        Run(Sub() ReadVerificationPoint(index))
+    End Sub
+    Friend Sub ReadVerificationPoint(index As UInt16)
         If index = 0 Then _sensor.StartQuery(iLoadSensor.ENUM_QUERY_TYPE.hardwareTare)
         Dim counts() As Double = _sensor.GetCalibrationCounts()
         ShowCounts(verCtl, index, counts)
