@@ -63,6 +63,7 @@ Public Class frmCustomeriLoadCal
                                 Btn("Read coefficients", AddressOf cmdReadCoefficients_Click), txtCal})
         cmdBurn.Enabled = False
         verCtl.Enabled = False
+        verCtl.Width = 890
         side = Page("Verify", verCtl)
         side.Controls.AddRange(New Control() {Btn("Save verification", AddressOf cmdSaveVerify_Click),
                                 Btn("Load verification", AddressOf cmdLoadVerify_Click), lblMaxErr})
