@@ -81,12 +81,12 @@ Public Class frmCustomeriLoadCal
         txtSku = Param(side, "SKU", 1, "Burn", AddressOf cmdBurnSku_Click)(0)
         txtCapacity = Param(side, "Capacity", 1, "Burn", AddressOf cmdBurnCapacity_Click)(0)
         txtK0 = Param(side, "K0", 1, "Burn", AddressOf cmdBurnK0_Click)(0)
-        txtCps = Param(side, "CPS", 1, "Burn", Sub() _sensor.BurnCPS(CUShort(Val(txtCps.Text))))(0)
-        txtCss = Param(side, "CSS", 1, "Burn", Sub() _sensor.BurnCSS(CUShort(Val(txtCss.Text))))(0)
-        txtCla = Param(side, "CLA", 1, "Burn", Sub() _sensor.BurnCLA(CUShort(Val(txtCla.Text))))(0)
+        txtCps = Param(side, "CPS", 1, "Burn", AddressOf cmdBurnCps_Click)(0)
+        txtCss = Param(side, "CSS", 1, "Burn", AddressOf cmdBurnCss_Click)(0)
+        txtCla = Param(side, "CLA", 1, "Burn", AddressOf cmdBurnCla_Click)(0)
         Dim n() As TextBox = Param(side, "n0, n1, n2, cta", 4, "Burn", AddressOf cmdBurnN0N1_Click)
         txtN0 = n(0) : txtN1 = n(1) : txtN2 = n(2) : txtCta = n(3)
-        txtTare = Param(side, "Tare counts", 1, "Force", Sub() _sensor.ForceTareCounts(CLng(Val(txtTare.Text))))(0)
+        txtTare = Param(side, "Tare counts", 1, "Force", AddressOf cmdForceTare_Click)(0)
         Row(side, Btn("Burn FAZ of the calibration", AddressOf cmdBurnFaz_Click))
         side.Controls.Add(lblParam)
 
@@ -389,6 +389,18 @@ Public Class frmCustomeriLoadCal
     End Sub
     Friend Sub cmdBurnK0_Click()
         lblParam.Text = "SK0 read back: " & _sensor.BurnK0(txtK0.Text.Trim)
+    End Sub
+    Friend Sub cmdBurnCps_Click()
+        _sensor.BurnCPS(CUShort(Val(txtCps.Text)))
+    End Sub
+    Friend Sub cmdBurnCss_Click()
+        _sensor.BurnCSS(CUShort(Val(txtCss.Text)))
+    End Sub
+    Friend Sub cmdBurnCla_Click()
+        _sensor.BurnCLA(CUShort(Val(txtCla.Text)))
+    End Sub
+    Friend Sub cmdForceTare_Click()
+        _sensor.ForceTareCounts(CLng(Val(txtTare.Text)))
     End Sub
     Friend Sub cmdBurnN0N1_Click()
         _sensor.BurnN0N1(Val(txtN0.Text), Val(txtN1.Text), Val(txtN2.Text), Val(txtCta.Text))
