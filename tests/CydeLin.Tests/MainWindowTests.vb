@@ -58,7 +58,7 @@ Public Class MainWindowTests
 
     Public Sub New()
         LvIniFile.FileName = Path.GetTempFileName()
-        File.WriteAllText(LvIniFile.FileName, "[UsbDirectOptions]" & vbLf & "ReadTimeOut=1500" & vbLf)
+        File.WriteAllText(LvIniFile.FileName, "[UsbDirectOptions]" & vbLf & "ReadTimeOut=3000" & vbLf)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
