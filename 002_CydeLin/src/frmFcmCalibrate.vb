@@ -1,7 +1,7 @@
 Option Compare Text
 Public Class frmFcmCalibrate
 
-	Private _sensor As clsLsFcmCalibrate
+	Private _sensor As clsLsFcmHs1KCalibrate
 	Private _page(10) As Panel
 	Private _ndecimal As UShort = 2
     ''' <summary>
@@ -11,13 +11,13 @@ Public Class frmFcmCalibrate
     Private _sDisplayFormat As String = "0." & New String("0"c, _ndecimal)
     Private _isOperating As Boolean
     Private _load As Double = 0
-    Private _loadDirection As clsLsFcmCalibrate.Enum_LOAD_DIRECTION = clsLsFcmCalibrate.Enum_LOAD_DIRECTION.TensionOnly
+    Private _loadDirection As clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION = clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.TensionOnly
 
     Private Sub frmFcmCalibrate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         For Each sensor_ As clsLsDevice In gLsDevices_
-            ' Every entry in gLsDevices_ is cast to clsLsFcmCalibrate, so any other device type in
+            ' Every entry in gLsDevices_ is cast to clsLsFcmHs1KCalibrate, so any other device type in
             ' that list throws here.
-            cmbPort.Items.Add(CType(sensor_, clsLsFcmCalibrate).PortName)
+            cmbPort.Items.Add(CType(sensor_, clsLsFcmHs1KCalibrate).PortName)
         Next
         With cmbUnits
             .Items.Add("LB")
@@ -37,7 +37,7 @@ Public Class frmFcmCalibrate
 
     Private Sub cmbPort_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbPort.SelectedIndexChanged
         Dim portName As String = cmbPort.Text
-        Me._sensor = CType(gLsDevices_.Find(portName), clsLsFcmCalibrate)
+        Me._sensor = CType(gLsDevices_.Find(portName), clsLsFcmHs1KCalibrate)
 		AddHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
 		With Me._sensor
 			lblDevType.Text = .SubModel
@@ -126,12 +126,12 @@ Public Class frmFcmCalibrate
 
     Private Sub cmdTare_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdTare.Click
         Hourglass.Show()
-        _sensor.StartQuery(clsLsFcmCalibrate.ENUM_QUERY_TYPE.hardwareTare)
+        _sensor.StartQuery(clsLsFcmHs1KCalibrate.ENUM_QUERY_TYPE.hardwareTare)
         Hourglass.Release(False)
     End Sub
 
     Protected Sub cmdStart_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles cmdStart.Click
-        _sensor.StartQuery(clsLsFcmCalibrate.ENUM_QUERY_TYPE.load)
+        _sensor.StartQuery(clsLsFcmHs1KCalibrate.ENUM_QUERY_TYPE.load)
         _isOperating = True
         cmdStart.Enabled = False
         cmdStop.Enabled = True
@@ -146,7 +146,7 @@ Public Class frmFcmCalibrate
         TimerDisplay.Enabled = False
     End Sub
 
-    Private Sub Sensor_DataReceived(ByVal sensorId As UShort, ByVal dataPacket As clsLsFcmCalibrate.STRUCT_DATA_PACKET)
+    Private Sub Sensor_DataReceived(ByVal sensorId As UShort, ByVal dataPacket As clsLsFcmHs1KCalibrate.STRUCT_DATA_PACKET)
         ' Only the latest value is kept; the timer shows it.
         _load = dataPacket.w
     End Sub
@@ -168,11 +168,11 @@ Public Class frmFcmCalibrate
 
     Private Sub ShowLoadDirection()
         Select Case _loadDirection
-            Case CydeLin.clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
+            Case CydeLin.clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
                 lblDirection.Text = "Compression Only"
-            Case CydeLin.clsLsFcmCalibrate.Enum_LOAD_DIRECTION.TensionOfUniversal
+            Case CydeLin.clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.TensionOfUniversal
                 lblDirection.Text = "Tension"
-            Case CydeLin.clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
+            Case CydeLin.clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
                 lblDirection.Text = "Compression"
             ' TensionOnly, the field's initial value, lands here along with any unlisted value.
             Case Else

@@ -1,7 +1,7 @@
 Option Compare Text
 Imports LvCurveFitLib
 Public Class frmFcmCubicCal
-    Dim _sensor As clsLsFcmCalibrate
+    Dim _sensor As clsLsFcmHs1KCalibrate
     Dim _page(10) As Panel              '0 for A, 1 for B...
     Dim _ndecimal As UShort = 2
     ''' <summary>
@@ -11,7 +11,7 @@ Public Class frmFcmCubicCal
     Dim _sDisplayFormat As String = "0." & New String("0"c, _ndecimal)
     Dim _isOperating As Boolean
     Dim _load As Double = 0.0
-    Dim _loadDirection As clsLsFcmCalibrate.Enum_LOAD_DIRECTION = clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
+    Dim _loadDirection As clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION = clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
 
 
     Private Sub frmFcmCubicCal_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
@@ -32,7 +32,7 @@ Public Class frmFcmCubicCal
         Hourglass.Show()
         Dim sensor As clsLsDevice
         For Each sensor In gLsDevices_
-            cmbPort.Items.Add(CType(sensor, clsLsFcmCalibrate).PortName)
+            cmbPort.Items.Add(CType(sensor, clsLsFcmHs1KCalibrate).PortName)
         Next
         With cmbUnits
             .Items.Add("LB")
@@ -147,7 +147,7 @@ Public Class frmFcmCubicCal
 
     Private Sub cmdTare_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTare.Click
         Hourglass.Show()
-        _sensor.StartQuery(clsLsFcmCalibrate.ENUM_QUERY_TYPE.hardwareTare)
+        _sensor.StartQuery(clsLsFcmHs1KCalibrate.ENUM_QUERY_TYPE.hardwareTare)
         Hourglass.Release(False)
     End Sub
 
@@ -160,7 +160,7 @@ Public Class frmFcmCubicCal
     ''' </summary>
     Protected Sub cmdStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdStart.Click
         Hourglass.Show()
-        _sensor.StartQuery(clsLsFcmCalibrate.ENUM_QUERY_TYPE.load)
+        _sensor.StartQuery(clsLsFcmHs1KCalibrate.ENUM_QUERY_TYPE.load)
         _isOperating = True
         cmdStart.Enabled = False
         cmdStop.Enabled = True
@@ -180,7 +180,7 @@ Public Class frmFcmCubicCal
         Hourglass.Release(False)
 
     End Sub
-    Private Sub Sensor_DataReceived(ByVal sensorId As UShort, ByVal dataPacket As clsLsFcmCalibrate.STRUCT_DATA_PACKET)
+    Private Sub Sensor_DataReceived(ByVal sensorId As UShort, ByVal dataPacket As clsLsFcmHs1KCalibrate.STRUCT_DATA_PACKET)
         ' Only the latest packet is kept. The 250 ms display timer shows at most four values per
         ' second, and packets between ticks are overwritten.
         _load = dataPacket.w
@@ -199,11 +199,11 @@ Public Class frmFcmCubicCal
     End Sub
     Private Sub ShowLoadDirection()
         Select Case _loadDirection
-            Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
+            Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
                 lblDirection.Text = "Compression Only"
-            Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.TensionOfUniversal
+            Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.TensionOfUniversal
                 lblDirection.Text = "Tension (of Universal)"
-            Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
+            Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
                 lblDirection.Text = "Compression (of Universal)"
             ' This also catches TensionOnly and any value not listed above.
             Case Else
@@ -266,9 +266,9 @@ Public Class frmFcmCubicCal
             ' Only CompressionOnly burns the first row's reading through BurnFAZ. This happens
             ' before the switch flags are chosen.
             Select Case _loadDirection
-                Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
+                Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
                     'only one curve
-                Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
+                Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
                     'This fixes the compr-only bug 
                     _sensor.BurnFAZ(dgv.Rows(0).Cells("colCounts").Value)
 
@@ -281,9 +281,9 @@ Public Class frmFcmCubicCal
             ' switch. Universal modes pick the compression or tension switch from the curve's
             ' direction. Unset flags keep their default False.
             Select Case _loadDirection
-                Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.TensionOnly, clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
+                Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.TensionOnly, clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
                     forceOriginSwitch = True
-                Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.TensionOfUniversal, clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
+                Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.TensionOfUniversal, clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
                     If iscompressionCurve Then
                         forceComprSwitch = True
                     Else

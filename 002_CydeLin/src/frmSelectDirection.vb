@@ -1,7 +1,7 @@
 Option Compare Text
 
 Public Class frmSelectDirection
-    Private _loadDirection As clsLsFcmCalibrate.Enum_LOAD_DIRECTION
+    Private _loadDirection As clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION
 
 
     ''' <summary>
@@ -12,13 +12,13 @@ Public Class frmSelectDirection
         Dim rb As System.Windows.Forms.RadioButton = CType(sender, System.Windows.Forms.RadioButton)
         Select Case rb.Tag
             Case "co"
-                _loadDirection = clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
+                _loadDirection = clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
             Case "tu"
-                _loadDirection = clsLsFcmCalibrate.Enum_LOAD_DIRECTION.TensionOfUniversal
+                _loadDirection = clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.TensionOfUniversal
             Case "cu"
-                _loadDirection = clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
+                _loadDirection = clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
             Case Else
-                _loadDirection = clsLsFcmCalibrate.Enum_LOAD_DIRECTION.TensionOnly
+                _loadDirection = clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.TensionOnly
         End Select
     End Sub
 
@@ -27,22 +27,22 @@ Public Class frmSelectDirection
     ''' </summary>
     Private Sub frmSelectDirection_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Select Case _loadDirection
-            Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.TensionOnly
+            Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.TensionOnly
                 optTensionOnly.Checked = True
-            Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
+            Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOnly
                 optCompressionOnly.Checked = True
-            Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.TensionOfUniversal
+            Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.TensionOfUniversal
                 optTension.Checked = True
-            Case clsLsFcmCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
+            Case clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION.CompressionOfUniversal
                 optCompression.Checked = True
         End Select
     End Sub
 
-    Public Property LoadDirection() As clsLsFcmCalibrate.Enum_LOAD_DIRECTION
+    Public Property LoadDirection() As clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION
         Get
             Return _loadDirection
         End Get
-        Set(ByVal Value As clsLsFcmCalibrate.Enum_LOAD_DIRECTION)
+        Set(ByVal Value As clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION)
             _loadDirection = Value
         End Set
     End Property
@@ -51,7 +51,7 @@ Public Class frmSelectDirection
     ''' The designer checks Tension Only inside InitializeComponent, which raises CheckedChanged, so
     ''' loadDir must be stored afterwards or it is overwritten.
     ''' </summary>
-    Public Sub New(ByVal loadDir As clsLsFcmCalibrate.Enum_LOAD_DIRECTION)
+    Public Sub New(ByVal loadDir As clsLsFcmHs1KCalibrate.Enum_LOAD_DIRECTION)
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()

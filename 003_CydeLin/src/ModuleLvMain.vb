@@ -14,6 +14,7 @@ Module ModuleLvMain
     ''' The main entry point for running calibration routines
     ''' </summary>
     Sub Main()
+        _gStayHealthyMode = My.Application.CommandLineArgs.Contains("/StayHealthy")
         ' Visual styles must be enabled before the first form is created.
         Application.EnableVisualStyles()
         ' The splash is modal, so the calibration form opens only after it closes. Closing the

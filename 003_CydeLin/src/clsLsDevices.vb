@@ -165,7 +165,9 @@ Public Class clsLsDevices
 
                     '-- add the devices to the list
                     Select Case comPortType
-                        ' FCM and Unknown fall through the Select and are not added here.
+                        ' Unknown falls through the Select and is not added here.
+                        Case clsLsDevice.Enum_LsDevice.FCM
+                            _lsDevices.Add(New clsLsFcmHs1KCalibrate(comNum, baudrate, comPortType, pnpDeviceID))
                         Case clsLsDevice.Enum_LsDevice.DQ4000
                             _lsDevices.Add(New clsLsDq4000(comNum, baudrate, comPortType, pnpDeviceID))
                         Case clsLsDevice.Enum_LsDevice.iLoad
@@ -289,8 +291,7 @@ Public Class clsLsDevices
 
             '-- on rf systems, all chips are on 9600 baud.
             baudRate = CUInt(9600)
-            ' Callers' Select blocks have no FCM case, so these ports are not added to the
-            ' list.
+            ' Callers add these ports to the list as FCM devices.
             comPortType = clsLsDevice.Enum_LsDevice.FCM
             Exit Sub
         End If
@@ -498,6 +499,8 @@ Public Class clsLsDevices
                                          '-- add the serial port to the device collection
                                          SyncLock _lsDevices
                                              Select Case comPortType
+                                                 Case clsLsDevice.Enum_LsDevice.FCM
+                                                     _lsDevices.Add(New clsLsFcmHs1KCalibrate(name, baudrate, comPortType, _ftdiVidPid))
                                                  Case clsLsDevice.Enum_LsDevice.DQ4000
                                                      _lsDevices.Add(New clsLsDq4000(name, baudrate, comPortType, _ftdiVidPid))
                                                  Case clsLsDevice.Enum_LsDevice.iLoad

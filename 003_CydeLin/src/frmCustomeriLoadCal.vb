@@ -92,6 +92,12 @@ Public Class frmCustomeriLoadCal
 
         Controls.Add(tabs)
         Controls.Add(top)
+        Dim menu As New MenuStrip
+        Dim fcm = CType(menu.Items.Add("FCM"), ToolStripMenuItem)
+        fcm.DropDownItems.Add("2-point and mV/V calibration", Nothing, Sub() Call New frmFcmCalibrate().Show())
+        fcm.DropDownItems.Add("Cubic calibration", Nothing, Sub() Call New frmFcmCubicCal().Show())
+        fcm.DropDownItems.Add("HS-1K calibration", Nothing, Sub() Call New frmFcmHS1KCal().Show())
+        Controls.Add(menu)
     End Sub
 
 #Region "Layout helpers"

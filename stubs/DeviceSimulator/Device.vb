@@ -12,6 +12,7 @@ Public MustInherit Class Device
     Public Shared Function Create(model As String) As Device
         Select Case model.ToUpperInvariant()
             Case "DQ4000" : Return New Dq4000Cell()
+            Case "DI-100", "DI-1000", "DI-1000HS-1K" : Return New Fcm(model)
             Case Else : Return ILoad.Create(model)
         End Select
     End Function
