@@ -105,9 +105,9 @@ Partial Class frmFcmCubicCal
         '
         'dgv
         '
-        Me.dgv.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.AllCells
         Me.dgv.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dgv.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colPointNo, Me.colLoad, Me.colCounts, Me.colRead})
+        Me.dgv.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.AllCells
         Me.dgv.Location = New System.Drawing.Point(14, 19)
         Me.dgv.MultiSelect = False
         Me.dgv.Name = "dgv"
