@@ -4,6 +4,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+[ -e /dev/snd ] || export ALSA_CONFIG_PATH=$PWD/alsa-null.conf
 db/start-mariadb.sh  # the database "sensors" that the tests read
 dotnet build CalibrationSuite.sln -nologo -v q -clp:ErrorsOnly
 runner=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')xunit.runner.console/2.9.3/tools/net48/xunit.console.exe

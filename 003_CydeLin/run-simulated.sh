@@ -6,6 +6,7 @@
 # starts its scan once it is activated. The simulators stop when CydeLin ends.
 set -euo pipefail
 cd "$(dirname "$0")/.."
+[ -e /dev/snd ] || export ALSA_CONFIG_PATH=$PWD/alsa-null.conf
 dotnet build 003_CydeLin/src -nologo -v q -clp:ErrorsOnly
 dotnet build stubs/DeviceSimulator -nologo -v q -clp:ErrorsOnly
 pids=()

@@ -17,12 +17,14 @@ Public MustInherit Class Device
         End Select
     End Function
 
-    ''' <summary>The applied load read from LoadFile, 0 while there is none.</summary>
+    Private _appliedLoad As Double
+
+    ''' <summary>The applied load read from LoadFile, 0 while there is none; the last one while the file is being rewritten.</summary>
     Public ReadOnly Property AppliedLoad As Double
         Get
             Dim value As Double
-            If File.Exists(LoadFile) Then Double.TryParse(File.ReadAllText(LoadFile).Trim, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, value)
-            Return value
+            If File.Exists(LoadFile) AndAlso Double.TryParse(File.ReadAllText(LoadFile).Trim, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, value) Then _appliedLoad = value
+            Return _appliedLoad
         End Get
     End Property
 

@@ -7,54 +7,12 @@ Imports System.Diagnostics
 Public Class MainWindowTests
     Implements IDisposable
 
-    ''' <summary>A simulated device behind a port of its own; what the port sends it is kept in Log.</summary>
-    Private NotInheritable Class Device
-        Implements IDisposable
-        Private Shared _count As Integer
-        Private ReadOnly _socat As Process
-        Public ReadOnly PortName, LoadFile, Log As String
-
-        Public Sub New(model As String)
-            Dim id = Process.GetCurrentProcess().Id & "w" & Threading.Interlocked.Increment(_count)
-            PortName = "/dev/ttyUSBwin" & id
-            LoadFile = Path.Combine(Path.GetTempPath(), "win" & id & ".load")
-            Log = Path.Combine(Path.GetTempPath(), "win" & id & ".log")
-            Dim exe = Path.Combine(SimulatedDevice.Root, "stubs", "DeviceSimulator", "bin", "Debug", "DeviceSimulator.exe")
-            _socat = Process.Start("socat", $"PTY,link={PortName},raw,echo=0 SYSTEM:""tee {Log} | mono {exe} {model} {LoadFile}""")
-            While Not (File.Exists(PortName) AndAlso File.Exists(LoadFile))
-                Threading.Thread.Sleep(50)
-            End While
-        End Sub
-
-        Public WriteOnly Property Load As Double
-            Set(value As Double)
-                File.WriteAllText(LoadFile, value.ToString(Globalization.CultureInfo.InvariantCulture))
-            End Set
-        End Property
-
-        ''' <summary>The lines received since mark (a length of the log).</summary>
-        Public Function Lines(Optional mark As Long = 0) As String()
-            Return File.ReadAllText(Log).Substring(CInt(mark)).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
-        End Function
-
-        Public Function Mark() As Long
-            Return New FileInfo(Log).Length
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Process.Start("kill", _socat.Id.ToString()).WaitForExit()
-            _socat.WaitForExit()
-            File.Delete(LoadFile)
-            File.Delete(Log)
-        End Sub
-    End Class
-
     ''' <summary>The list that the splash builds.</summary>
     Private Class PortScan
         Inherits clsLsDevices
     End Class
 
-    Private ReadOnly _devices As New List(Of Device)
+    Private ReadOnly _devices As New List(Of SimulatedDevice)
 
     Public Sub New()
         LvIniFile.FileName = Path.GetTempFileName()
@@ -68,13 +26,13 @@ Public Class MainWindowTests
 
     ''' <summary>Starts the devices, scans the ports as the splash does and makes the window.</summary>
     Private Function Window(ParamArray models As String()) As frmCustomeriLoadCal
-        _devices.AddRange(models.Select(Function(m) New Device(m)))
+        _devices.AddRange(models.Select(Function(m) New SimulatedDevice(m)))
         gLsDevices_ = New PortScan
         Return New frmCustomeriLoadCal
     End Function
 
     ''' <summary>Picks the device's entry and opens it.</summary>
-    Private Shared Sub Open(w As frmCustomeriLoadCal, d As Device, Optional channel As String = "1")
+    Private Shared Sub Open(w As frmCustomeriLoadCal, d As SimulatedDevice, Optional channel As String = "1")
         w.cmbSensor.SelectedIndex = w.cmbSensor.Items.IndexOf(w.cmbSensor.Items.Cast(Of String).First(Function(s) s.StartsWith(d.PortName & " ")))
         w.txtChannel.Text = channel
         w.cmdOpen_Click(Nothing, Nothing)
@@ -97,7 +55,7 @@ Public Class MainWindowTests
     End Function
 
     ''' <summary>Reads rows at the device's loads; the grid's loads are twice those, as in another unit.</summary>
-    Private Shared Sub ReadPoints(w As frmCustomeriLoadCal, d As Device, ParamArray loads As Double())
+    Private Shared Sub ReadPoints(w As frmCustomeriLoadCal, d As SimulatedDevice, ParamArray loads As Double())
         For i As UShort = 0 To CUShort(loads.Length - 1)
             d.Load = loads(i)
             w.calCtl(i) = (2 * loads(i)).ToString
