@@ -28,8 +28,12 @@ Public MustInherit Class Device
         End Get
     End Property
 
+    ''' <summary>While set, its answer is sent again and again (a count stream), until a character arrives.</summary>
+    Public Property Stream As Func(Of String)
+
     ''' <summary>Takes one received character; returns the answer once a line is complete.</summary>
     Public Overridable Function Receive(c As Char) As String
+        Stream = Nothing
         If c = vbLf Then Return ""
         If c <> vbCr Then _line.Append(c) : Return ""
         Dim line = _line.ToString.Trim

@@ -57,13 +57,17 @@ Public Module LoadCell
         Return If(c1 = c0, l0, l0 + (x - c0) * (l1 - l0) / (c1 - c0))
     End Function
 
-    ''' <summary>Adds the count poll, the load poll and the tare CT0 (which stores the counts as FT0) to a model.</summary>
+    ''' <summary>Adds the count poll, its stream O0S0, the load poll and the tare CT0 (which stores the counts as FT0) to a model.</summary>
     Public Sub AddPolls(device As Device, commands As IDictionary(Of String, Func(Of String, String)), p As IDictionary(Of String, String),
                         countPoll As String, loadPoll As String, loadOf As Func(Of Double, Double))
         commands(countPoll) = Function(rest)
                                   Dim cc = Counts(device.AppliedLoad)
                                   Return CountsReply(cc, Tared(p, cc, loadOf)) & vbCr & vbLf
                               End Function
+        commands("O0S0") = Function(rest)
+                               device.Stream = Function() commands(countPoll)("")
+                               Return ""
+                           End Function
         commands(loadPoll) = Function(rest) Thousandths(Tared(p, Counts(device.AppliedLoad), loadOf)) & vbCr & vbLf
         commands("CT0") = Function(rest)
                               p("FT0") = Counts(device.AppliedLoad).ToString()

@@ -10,15 +10,26 @@ Public Module Program
         Dim output = Console.OpenStandardOutput()
         ' A load file that is there tells that the device answers.
         If device.LoadFile <> "" AndAlso Not IO.File.Exists(device.LoadFile) Then IO.File.WriteAllText(device.LoadFile, "0")
+        Dim send = Sub(answer As String)
+                       If answer = "" Then Return
+                       Dim bytes = Text.Encoding.ASCII.GetBytes(answer)
+                       SyncLock output
+                           output.Write(bytes, 0, bytes.Length)
+                           output.Flush()
+                       End SyncLock
+                   End Sub
+        Dim streamer As New Threading.Thread(Sub()
+                                                 Do
+                                                     Dim stream = device.Stream
+                                                     If stream IsNot Nothing Then send(stream())
+                                                     Threading.Thread.Sleep(100)
+                                                 Loop
+                                             End Sub) With {.IsBackground = True}
+        streamer.Start()
         Do
             Dim b = input.ReadByte()
             If b < 0 Then Return 0
-            Dim answer = device.Receive(ChrW(b))
-            If answer <> "" Then
-                Dim bytes = Text.Encoding.ASCII.GetBytes(answer)
-                output.Write(bytes, 0, bytes.Length)
-                output.Flush()
-            End If
+            send(device.Receive(ChrW(b)))
         Loop
     End Function
 End Module

@@ -221,6 +221,12 @@ Public Class MainWindowTests
         Assert.Equal("Load    27.0000", text(1))
         Assert.StartsWith("Noise   CC 20000", text(2))
         Assert.EndsWith("Load 2.0000", text(2))
+        ' High-speed counts: the device streams raw lines, the load as sent.
+        w.StartMonitor(iLoadSensor.ENUM_QUERY_TYPE.highspeedCounts)
+        Threading.Thread.Sleep(1500)
+        w.tmrMonitor_Tick(Nothing, Nothing)
+        w.StopMonitor()
+        Assert.Equal("Load    27000.0000", w.txtMonitor.Lines(1))
         ' v9C sends none: the load poll's average is shown; Tare zeroes it.
         Open(w, _devices(1))
         _devices(1).Load = 40
