@@ -214,6 +214,15 @@ Public Class frmCustomeriLoadCal
         grid.CR(index) = counts(2).ToString("0")
         grid.TC(index) = counts(3).ToString("0.00")
     End Sub
+    ''' <summary>A saved point's load, CC, CX, CR and TC into a row; Nothing empties it.</summary>
+    Private Sub ShowSavedPoint(grid As calibrateUserControl, index As UInt16, values() As Double)
+        Dim text() As String = If(values Is Nothing, {"", "", "", "", ""}, values.Select(Function(v) v.ToString).ToArray)
+        grid(index) = text(0)
+        grid.CC(index) = text(1)
+        grid.CX(index) = text(2)
+        grid.CR(index) = text(3)
+        grid.TC(index) = text(4)
+    End Sub
     ''' <summary>
     ''' The rows of the calibration grid that hold both a load and counts.
     ''' </summary>
@@ -265,12 +274,7 @@ Public Class frmCustomeriLoadCal
             Exit Sub
         End If
         For i As UInt16 = 0 To MAX_POINTS - 1
-            Dim has As Boolean = i < cs.PointCount
-            calCtl(i) = If(has, cs(i).ToString, "")
-            calCtl.CC(i) = If(has, cs.CC(i).ToString, "")
-            calCtl.CX(i) = If(has, cs.CX(i).ToString, "")
-            calCtl.CR(i) = If(has, cs.CR(i).ToString, "")
-            calCtl.TC(i) = If(has, cs.TC(i).ToString, "")
+            ShowSavedPoint(calCtl, i, If(i < cs.PointCount, {cs(i), cs.CC(i), cs.CX(i), cs.CR(i), cs.TC(i)}, Nothing))
         Next
     End Sub
     Friend Sub cmdBurn_Click(sender As Object, e As EventArgs)
@@ -328,11 +332,7 @@ Public Class frmCustomeriLoadCal
         End If
         For i As UInt16 = 0 To MAX_POINTS - 1
             Dim has As Boolean = i < vs.PointCount
-            verCtl(i) = If(has, vs(i).ToString, "")
-            verCtl.CC(i) = If(has, vs.CC(i).ToString, "")
-            verCtl.CX(i) = If(has, vs.CX(i).ToString, "")
-            verCtl.CR(i) = If(has, vs.CR(i).ToString, "")
-            verCtl.TC(i) = If(has, vs.TC(i).ToString, "")
+            ShowSavedPoint(verCtl, i, If(has, {vs(i), vs.CC(i), vs.CX(i), vs.CR(i), vs.TC(i)}, Nothing))
             verCtl.WH(i) = If(has, vs.O0W1(i).ToString, "")
             verCtl.WS(i) = If(has, vs.WS(i).ToString, "")
             verCtl.ErrorH(i) = ""
