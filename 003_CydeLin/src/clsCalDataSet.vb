@@ -439,13 +439,13 @@ Public Class clsCalDataSet
     ' The piecewise fit uses only the up-only points and needs at least 3 of them.
     _pwlFit = CType(ComputePwlFit(lstCUpOnly, lstLoadUpOnly, sensorCapacity), LvPwl1Way)
 
-    ' Nonlinearity comes from the up-only fits. Orders 2 and 3 stay 0 unless the full set has more
-    ' than 2 or 3 points.
+    ' Nonlinearity comes from the up-only fits. Orders 2 and 3 stay 0 unless the up-only points
+    ' number more than 2 or 3.
     _stats.o1nl = _lFitUpOnly.FullScaleErrorPercent
-    If nPoint > 2 Then
+    If lstLoadUpOnly.Count > 2 Then
       _stats.o2nl = _qFitUpOnly.FullScaleErrorPercent
     End If
-    If nPoint > 3 Then
+    If lstLoadUpOnly.Count > 3 Then
       _stats.o3nl = _cFitUpOnly.FullScaleErrorPercent
     End If
 

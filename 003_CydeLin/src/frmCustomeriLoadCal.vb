@@ -237,7 +237,7 @@ Public Class frmCustomeriLoadCal
     End Function
     Friend Sub cmdCompute_Click(sender As Object, e As EventArgs)
         _calSet = GridCalSet()
-        _calSet.ComputeStatistics(_sensor.LoadCapacity)
+        Dim computed As Boolean = _calSet.ComputeStatistics(_sensor.LoadCapacity)
         Dim sb As New System.Text.StringBuilder
         sb.AppendLine("Points: " & _calSet.PointCount)
         Dim names() As String = {"Linear", "Quadratic", "Cubic"}
@@ -261,8 +261,8 @@ Public Class frmCustomeriLoadCal
             End With
         End If
         txtCal.Text = sb.ToString
-        cmdBurn.Enabled = True
-        verCtl.Enabled = True
+        cmdBurn.Enabled = computed
+        verCtl.Enabled = computed
     End Sub
     Friend Sub cmdSavePoints_Click(sender As Object, e As EventArgs)
         GridCalSet().WriteCalDataSetToIniFile()

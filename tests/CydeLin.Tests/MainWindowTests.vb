@@ -258,8 +258,17 @@ Public Class MainWindowTests
         w.txtCla.Text = "3" : w.cmdBurnCla_Click()
         w.txtN0.Text = "0.1" : w.txtN1.Text = "0.2" : w.txtN2.Text = "0.3" : w.txtCta.Text = "0.25"
         w.cmdBurnN0N1_Click()
-        ReadPoints(w, d, 0, 10, 20)
+        ReadPoints(w, d, 0)
         w.cmdCompute_Click(Nothing, Nothing)
+        Assert.False(w.cmdBurn.Enabled Or w.verCtl.Enabled)
+        ' Up and down: the rising half 0, 50, 100 is too short for the up-only cubic, whose
+        ' non-linearity stays 0.
+        ReadPoints(w, d, 0, 50, 100, 50, 0)
+        w.cmdCompute_Click(Nothing, Nothing)
+        Assert.Equal({"Points: 5", "Linear: -2.0000000E2 2.0000000E-4"}, w.txtCal.Lines.Take(2))
+        Assert.StartsWith("Cubic: ", w.txtCal.Lines(3))
+        Assert.Equal("Non-linearity    0.0000 / 0.0000 / 0.0000", w.txtCal.Lines(5))
+        Assert.True(w.cmdBurn.Enabled And w.verCtl.Enabled)
         w.cmdBurnFaz_Click()
         w.txtTare.Text = "123" : w.cmdForceTare_Click()
         Assert.Equal({"CPS 20", "CSS 2", "CLA 3", "CN0 1 ", "CN1 1.0000000E-1", "CN2 2.0000000E-1", "FTA 25"}, d.Lines(m).Take(7))
