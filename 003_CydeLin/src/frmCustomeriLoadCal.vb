@@ -22,6 +22,7 @@ Public Class frmCustomeriLoadCal
     Friend _verifySet As clsVerifyDataSet
     Private _packet As iLoadSensor.DATA_PACKET
     Private _gotPacket As Boolean
+    Private _monitorQuery As iLoadSensor.ENUM_QUERY_TYPE
 
     Friend cmbSensor As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 260}
     Friend txtChannel As New TextBox With {.Text = "1", .Width = 40}
@@ -346,6 +347,7 @@ Public Class frmCustomeriLoadCal
     Friend Sub StartMonitor(q As iLoadSensor.ENUM_QUERY_TYPE)
         StopMonitor()
         _gotPacket = False
+        _monitorQuery = q
         _sensor.ResetPeakAndLow()
         _sensor.StartQuery(q)
         tmrMonitor.Start()
@@ -364,9 +366,13 @@ Public Class frmCustomeriLoadCal
     End Sub
     ''' <summary>
     ''' Shows the last packet; firmwares that send none show the averages the query feeds, the
-    ''' load scaled as ReadO0W1 scales it.
+    ''' load scaled as ReadO0W1 scales it. The load poll reads the load alone.
     ''' </summary>
     Friend Sub tmrMonitor_Tick(sender As Object, e As EventArgs) Handles tmrMonitor.Tick
+        If _monitorQuery = iLoadSensor.ENUM_QUERY_TYPE.load Then
+            txtMonitor.Text = String.Format("Load    {0:0.0000}", _sensor.w0Avg.Average / 1000)
+            Return
+        End If
         Dim p As iLoadSensor.DATA_PACKET = _packet
         If Not _gotPacket Then
             p.cc = _sensor.s0Avg(0).Average

@@ -1175,14 +1175,14 @@ gotIt:
                     str = thisPort.ReadTo(vbCr).Trim
                     parsed = str.Split(delimiters, StringSplitOptions.RemoveEmptyEntries)
                     ' Values here are raw, not averaged. Peaks and lows are not updated, and wh is
-                    ' field 5 without the division by 1000.
+                    ' field 5 divided by 1000, as in the counts case.
                     If parsed.Length >= 6 Then
                         With _s0Data
                             .cc = Convert.ToDouble(parsed(0))
                             .cx = Convert.ToDouble(parsed(1))
                             .cr = Convert.ToDouble(parsed(2))
                             .tc = Convert.ToDouble(parsed(3))
-                            .wh = Convert.ToDouble(parsed(5))
+                            .wh = Convert.ToDouble(parsed(5)) / 1000 '- convert first to kg from grams
                         End With
                         RaiseEvent S0DataReceived(_s0Data)
                     End If

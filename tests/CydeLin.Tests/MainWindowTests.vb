@@ -221,13 +221,15 @@ Public Class MainWindowTests
         Assert.Equal("Load    27.0000", text(1))
         Assert.StartsWith("Noise   CC 20000", text(2))
         Assert.EndsWith("Load 2.0000", text(2))
-        ' High-speed counts: the device streams raw lines, the load as sent.
+        ' High-speed counts: the device streams raw lines, the load in thousandths.
+        d.Load = 12.5
         w.StartMonitor(iLoadSensor.ENUM_QUERY_TYPE.highspeedCounts)
         Threading.Thread.Sleep(1500)
         w.tmrMonitor_Tick(Nothing, Nothing)
         w.StopMonitor()
-        Assert.Equal("Load    27000.0000", w.txtMonitor.Lines(1))
-        ' v9C sends none: the load poll's average is shown; Tare zeroes it.
+        Assert.StartsWith("Counts  CC 1125000", w.txtMonitor.Lines(0))
+        Assert.Equal("Load    12.5000", w.txtMonitor.Lines(1))
+        ' Load: the load poll's average alone; Tare zeroes it.
         Open(w, _devices(1))
         _devices(1).Load = 40
         w.cmdMonitorTare_Click(Nothing, Nothing)
@@ -235,7 +237,7 @@ Public Class MainWindowTests
         Threading.Thread.Sleep(1500)
         w.tmrMonitor_Tick(Nothing, Nothing)
         w.StopMonitor()
-        Assert.Equal("Load    0.0000", w.txtMonitor.Lines(1))
+        Assert.Equal({"Load    0.0000"}, w.txtMonitor.Lines)
         Dim m = _devices(1).Mark
         Threading.Thread.Sleep(500)
         Assert.Equal(m, _devices(1).Mark)
