@@ -37,6 +37,7 @@ Public Class frmCustomeriLoadCal
     Friend rdoBoth As New RadioButton With {.Text = "Both", .AutoSize = True}
     Friend chkFlip As New CheckBox With {.Text = "Flip sign", .AutoSize = True}
     Friend cmdBurn As Button = Btn("Burn coefficients", AddressOf cmdBurn_Click)
+    Friend cmdFaz As Button = Btn("Burn FAZ of the calibration", AddressOf cmdBurnFaz_Click)
     Friend txtCal As TextBox = Box(300, "", 330)
     Friend lblMaxErr As New Label With {.AutoSize = True}
     Friend txtMonitor As TextBox = Box(200, "", 700)
@@ -63,6 +64,7 @@ Public Class frmCustomeriLoadCal
                                 Btn("Load points", AddressOf cmdLoadPoints_Click), cmdBurn,
                                 Btn("Read coefficients", AddressOf cmdReadCoefficients_Click), txtCal})
         cmdBurn.Enabled = False
+        cmdFaz.Enabled = False
         verCtl.Enabled = False
         verCtl.Width = 890
         side = Page("Verify", verCtl)
@@ -88,7 +90,7 @@ Public Class frmCustomeriLoadCal
         Dim n() As TextBox = Param(side, "n0, n1, n2, cta", 4, "Burn", AddressOf cmdBurnN0N1_Click)
         txtN0 = n(0) : txtN1 = n(1) : txtN2 = n(2) : txtCta = n(3)
         txtTare = Param(side, "Tare counts", 1, "Force", AddressOf cmdForceTare_Click)(0)
-        Row(side, Btn("Burn FAZ of the calibration", AddressOf cmdBurnFaz_Click))
+        Row(side, cmdFaz)
         side.Controls.Add(lblParam)
 
         Controls.Add(tabs)
@@ -169,11 +171,25 @@ Public Class frmCustomeriLoadCal
         End If
         Return t
     End Function
+    ''' <summary>
+    ''' True when every box holds a number (with number False, any text); else the first that
+    ''' doesn't is flashed.
+    ''' </summary>
+    Private Shared Function Entered(number As Boolean, ParamArray boxes() As TextBox) As Boolean
+        For Each b As TextBox In boxes
+            If b.Text.Trim = "" OrElse (number AndAlso Not IsNumeric(b.Text)) Then
+                FlashControl(b)
+                Return False
+            End If
+        Next
+        Return True
+    End Function
 #End Region
 
 #Region "Sensor"
     Friend Sub cmdOpen_Click(sender As Object, e As EventArgs)
         Dim dev As clsLsDevice = gLsDevices_.Find(cmbSensor.Text.Split(" "c)(0))
+        If dev Is Nothing Then FlashControl(cmbSensor) : Exit Sub
         If _sensor IsNot Nothing Then StopMonitor()
         If dev.ComPortType = clsLsDevice.Enum_LsDevice.DQ4000 Then
             _sensor = New clsDQ4000(dev.PortName, CInt(dev.BaudRate), CUShort(Val(txtChannel.Text)))
@@ -263,6 +279,7 @@ Public Class frmCustomeriLoadCal
         End If
         txtCal.Text = sb.ToString
         cmdBurn.Enabled = computed
+        cmdFaz.Enabled = computed
         verCtl.Enabled = computed
     End Sub
     Friend Sub cmdSavePoints_Click(sender As Object, e As EventArgs)
@@ -388,33 +405,42 @@ Public Class frmCustomeriLoadCal
 
 #Region "Identity and parameters"
     Friend Sub cmdBurnSerial_Click()
+        If Not Entered(False, txtSerial) Then Exit Sub
         _sensor.BurnSerialNo(txtSerial.Text.Trim)
         ShowSensor()
     End Sub
     Friend Sub cmdBurnSku_Click()
+        If Not Entered(False, txtSku) Then Exit Sub
         _sensor.BurnSKU(txtSku.Text.Trim)
         ShowSensor()
     End Sub
     Friend Sub cmdBurnCapacity_Click()
+        If Not Entered(True, txtCapacity) Then Exit Sub
         _sensor.BurnLoadCapacity(CUShort(Val(txtCapacity.Text)))
         ShowSensor()
     End Sub
     Friend Sub cmdBurnK0_Click()
+        If Not Entered(True, txtK0) Then Exit Sub
         lblParam.Text = "SK0 read back: " & _sensor.BurnK0(txtK0.Text.Trim)
     End Sub
     Friend Sub cmdBurnCps_Click()
+        If Not Entered(True, txtCps) Then Exit Sub
         _sensor.BurnCPS(CUShort(Val(txtCps.Text)))
     End Sub
     Friend Sub cmdBurnCss_Click()
+        If Not Entered(True, txtCss) Then Exit Sub
         _sensor.BurnCSS(CUShort(Val(txtCss.Text)))
     End Sub
     Friend Sub cmdBurnCla_Click()
+        If Not Entered(True, txtCla) Then Exit Sub
         _sensor.BurnCLA(CUShort(Val(txtCla.Text)))
     End Sub
     Friend Sub cmdForceTare_Click()
+        If Not Entered(True, txtTare) Then Exit Sub
         _sensor.ForceTareCounts(CLng(Val(txtTare.Text)))
     End Sub
     Friend Sub cmdBurnN0N1_Click()
+        If Not Entered(True, txtN0, txtN1, txtN2, txtCta) Then Exit Sub
         _sensor.BurnN0N1(Val(txtN0.Text), Val(txtN1.Text), Val(txtN2.Text), Val(txtCta.Text))
     End Sub
     Friend Sub cmdBurnFaz_Click()

@@ -248,13 +248,21 @@ Public Class MainWindowTests
         Dim w = Window("iLoad-v9C", "iLoad-v9E", "iLoad-v9P")
         Dim d = _devices(0)
         Open(w, d)
+        ' A capacity that isn't a number flashes its box and isn't sent; Open reads the old one back.
+        Dim flashes As Integer
+        AddHandler w.txtCapacity.BackColorChanged, Sub() flashes += 1
+        Dim m = d.Mark
+        w.txtCapacity.Text = "abc" : w.cmdBurnCapacity_Click()
+        Assert.Equal({4, m}, {flashes, d.Mark})
+        Open(w, d)
+        Assert.Equal("100", w.txtCapacity.Text)
         w.txtSerial.Text = "iLoad-0042" : w.cmdBurnSerial_Click()
         w.txtSku.Text = "SKU-7" : w.cmdBurnSku_Click()
         w.txtCapacity.Text = "250" : w.cmdBurnCapacity_Click()
         Assert.Equal("Serial no: iLoad-0042     SKU: SKU-7     Capacity: 250     Firmware: Firmware v9C", w.lblSensor.Text)
         w.txtK0.Text = "0.5" : w.cmdBurnK0_Click()
         Assert.Equal("SK0 read back: 0.5", w.lblParam.Text)
-        Dim m = d.Mark
+        m = d.Mark
         w.txtCps.Text = "20" : w.cmdBurnCps_Click()
         w.txtCss.Text = "2" : w.cmdBurnCss_Click()
         w.txtCla.Text = "3" : w.cmdBurnCla_Click()
@@ -262,7 +270,7 @@ Public Class MainWindowTests
         w.cmdBurnN0N1_Click()
         ReadPoints(w, d, 0)
         w.cmdCompute_Click(Nothing, Nothing)
-        Assert.False(w.cmdBurn.Enabled Or w.verCtl.Enabled)
+        Assert.False(w.cmdBurn.Enabled Or w.verCtl.Enabled Or w.cmdFaz.Enabled)
         ' Up and down: the rising half 0, 50, 100 is too short for the up-only cubic, whose
         ' non-linearity stays 0.
         ReadPoints(w, d, 0, 50, 100, 50, 0)
@@ -270,7 +278,7 @@ Public Class MainWindowTests
         Assert.Equal({"Points: 5", "Linear: -2.0000000E2 2.0000000E-4"}, w.txtCal.Lines.Take(2))
         Assert.StartsWith("Cubic: ", w.txtCal.Lines(3))
         Assert.Equal("Non-linearity    0.0000 / 0.0000 / 0.0000", w.txtCal.Lines(5))
-        Assert.True(w.cmdBurn.Enabled And w.verCtl.Enabled)
+        Assert.True(w.cmdBurn.Enabled And w.verCtl.Enabled And w.cmdFaz.Enabled)
         w.cmdBurnFaz_Click()
         w.txtTare.Text = "123" : w.cmdForceTare_Click()
         Assert.Equal({"CPS 20", "CSS 2", "CLA 3", "CN0 1 ", "CN1 1.0000000E-1", "CN2 2.0000000E-1", "FTA 25"}, d.Lines(m).Take(7))
