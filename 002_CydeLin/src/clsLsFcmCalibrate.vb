@@ -187,7 +187,7 @@ Public Class clsLsFcmCalibrate
 					thisPort.ReceivedBytesThreshold = 10
 					SerialPortSlowWrite(o0w1)
 					_startTime = DateTime.Now
-					_timeStampStopwatch.Start()
+					_timeStampStopwatch.Restart()
 				Case ENUM_QUERY_TYPE.hardwareTare
 					' Saves the running query type and sets none so the handler ignores bytes
 					' during the flush and CT0, then restores it.
@@ -301,7 +301,11 @@ Public Class clsLsFcmCalibrate
 				FlushThisPort()
 				Exit Sub
 			Catch ex2 As Exception
-				'if connection exists but gets wonky, create a new port
+				'if connection exists but gets wonky, close it and create a new port
+				Try
+					thisPort.Close()
+				Catch
+				End Try
 				CreateThisPort()
 			End Try
 		End If
@@ -398,8 +402,8 @@ Public Class clsLsFcmCalibrate
 
 
 	''' <summary>
-	''' Opens the port directly, so it fails if already open; errors are swallowed and _loadCapacity
-	''' then stays unchanged.
+	''' Opens the port directly, so it fails if already open; an error is passed on with its message,
+	''' the port is closed and _loadCapacity stays unchanged.
 	''' </summary>
 	Public Sub BurnUnitsAndCapacity(ByVal units As String, ByVal capacity As Double)
 		Try
@@ -418,7 +422,9 @@ Public Class clsLsFcmCalibrate
 			thisPort.Close()
 			_loadCapacity = capacity
 		Catch ex As Exception
+			Throw New Exception(ex.Message)
 		Finally
+			Me.TryClose()
 			Hourglass.Release(False)
 		End Try
 	End Sub
@@ -427,14 +433,17 @@ Public Class clsLsFcmCalibrate
 		Hourglass.Show()
 		Dim s As String = String.Empty
 		thisPort.Open()
-		SerialPortSlowWrite("SETTINGS" & vbCr)
-		Threading.Thread.Sleep(1000)
-		Do
-			s = s + thisPort.ReadLine()
-		Loop Until thisPort.BytesToRead = 0
+		Try
+			SerialPortSlowWrite("SETTINGS" & vbCr)
+			Threading.Thread.Sleep(1000)
+			Do
+				s = s + thisPort.ReadLine()
+			Loop Until thisPort.BytesToRead = 0
 
-		thisPort.Close()
-		Hourglass.Release(False)
+		Finally
+			thisPort.Close()
+			Hourglass.Release(False)
+		End Try
 		' LFs are removed and each CR becomes CRLF.
 		Return s.Replace(vbLf, String.Empty).Replace(vbCr, vbCrLf)
 
@@ -568,6 +577,8 @@ Public Class clsLsFcmCalibrate
 						Else
 							SerialPortSlowWrite(o0s1)
 						End If
+					Else
+						SerialPortSlowWrite(o0s1)
 					End If
 				Loop
 			End With
@@ -725,6 +736,7 @@ Public Class clsLsFcmCalibrate
 			Hourglass.Show()
 			Me.TryOpen()
 			SerialPortSlowWrite("FAZ " & counts0 & vbCr)
+			Return True
 
 		Catch
 			Return False

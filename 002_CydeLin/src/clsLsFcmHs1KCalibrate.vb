@@ -187,7 +187,7 @@ Public Class clsLsFcmHs1KCalibrate
                     ' thisPort_DataReceived.
                     SerialPortSlowWrite(o0w1, False)
                     _startTime = System.DateTime.Now
-                    _timeStampStopwatch.Start()
+                    _timeStampStopwatch.Restart()
                 Case ENUM_QUERY_TYPE.hardwareTare
                     Dim ttype As Int32 = _queryType
                     ' _queryType is cleared while the tare command is sent, so the handler does
@@ -314,8 +314,12 @@ Public Class clsLsFcmHs1KCalibrate
             Try
                 FlushThisPort()
             Catch ex As Exception
-                ' If flushing an already open port fails, a fresh port object is created and the
-                ' open loop is entered.
+                ' If flushing an already open port fails, it is closed, a fresh port object is
+                ' created and the open loop is entered.
+                Try
+                    thisPort.Close()
+                Catch
+                End Try
                 CreateThisPort()
                 GoTo D1
             End Try
@@ -447,12 +451,14 @@ D2:         res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, Ms
 
             thisPort.Close()
 
-            ' Updated only when every write succeeds. Exceptions are swallowed, so the caller gets
-            ' no failure signal.
+            ' Updated only when every write succeeds. An exception is passed on to the caller
+            ' with its message, and the port is closed.
             _loadCapacity = capacity
 
         Catch ex As Exception
+            Throw New Exception(ex.Message)
         Finally
+            TryClose()
             Hourglass.Release(False)
         End Try 'error opening port
     End Sub
@@ -464,17 +470,20 @@ D2:         res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, Ms
 
         thisPort.Open()
 
-        SerialPortSlowWrite("SETTINGS" & vbCr)
+        Try
+            SerialPortSlowWrite("SETTINGS" & vbCr)
 
-        System.Threading.Thread.Sleep(1000)
+            System.Threading.Thread.Sleep(1000)
 
-        Do
-            resp &= thisPort.ReadLine
-        Loop Until thisPort.BytesToRead = 0
+            Do
+                resp &= thisPort.ReadLine
+            Loop Until thisPort.BytesToRead = 0
 
-        thisPort.Close()
+        Finally
+            thisPort.Close()
 
-        Hourglass.Release(False)
+            Hourglass.Release(False)
+        End Try
         ' Line feeds are removed and carriage returns become CRLF so the text displays with line
         ' breaks in Windows controls.
         Return resp.Replace(vbLf, String.Empty).Replace(vbCr, vbCrLf)
@@ -638,7 +647,11 @@ D2:         res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, Ms
                     .DiscardInBuffer()
                     substr = section.Split(delimiters, StringSplitOptions.RemoveEmptyEntries)
 
-                    If substr.Length < 1 Then Continue Do
+                    If substr.Length < 1 Then
+                        ' An empty reply asks again, so the next read has a reply to wait for.
+                        SerialPortSlowWrite(o0s1)
+                        Continue Do
+                    End If
 
                     readingsCount += 1
 
@@ -820,6 +833,7 @@ D2:         res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, Ms
             TryOpen()
 
             SerialPortSlowWrite("FAZ " & CStr(counts0) & vbCr)
+            Return True
 
         Catch ex As Exception
             Return False

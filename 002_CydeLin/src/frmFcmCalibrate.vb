@@ -37,6 +37,7 @@ Public Class frmFcmCalibrate
 
     Private Sub cmbPort_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbPort.SelectedIndexChanged
         Dim portName As String = cmbPort.Text
+        If _sensor IsNot Nothing Then RemoveHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
         Me._sensor = CType(gLsDevices_.Find(portName), clsLsFcmHs1KCalibrate)
 		AddHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
 		With Me._sensor
@@ -144,6 +145,10 @@ Public Class frmFcmCalibrate
         cmdStart.Enabled = True
         cmdStop.Enabled = False
         TimerDisplay.Enabled = False
+    End Sub
+
+    Private Sub frmFcmCalibrate_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If _sensor IsNot Nothing Then RemoveHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
     End Sub
 
     Private Sub Sensor_DataReceived(ByVal sensorId As UShort, ByVal dataPacket As clsLsFcmHs1KCalibrate.STRUCT_DATA_PACKET)

@@ -68,6 +68,7 @@ Public Class frmFcmCubicCal
 
     Private Sub cmbPort_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbPort.SelectedIndexChanged
         Dim portName As String = cmbPort.Text
+        If _sensor IsNot Nothing Then RemoveHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
         _sensor = gLsDevices_.Find(portName)
         AddHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
         lblDevType.Text = _sensor.SubModel
@@ -179,6 +180,9 @@ Public Class frmFcmCubicCal
         TimerDisplay.Enabled = False
         Hourglass.Release(False)
 
+    End Sub
+    Private Sub frmFcmCubicCal_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If _sensor IsNot Nothing Then RemoveHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
     End Sub
     Private Sub Sensor_DataReceived(ByVal sensorId As UShort, ByVal dataPacket As clsLsFcmHs1KCalibrate.STRUCT_DATA_PACKET)
         ' Only the latest packet is kept. The 250 ms display timer shows at most four values per

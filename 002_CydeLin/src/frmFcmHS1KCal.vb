@@ -71,6 +71,7 @@ Public Class frmFcmHS1KCal
         node = cmbPort.Text
 
         ' GetSensor object. Attach data handler
+        If _sensor IsNot Nothing Then RemoveHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
         _sensor = CType(gLsDevices_.Find(node), clsLsFcmHs1KCalibrate)
 
         AddHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
@@ -246,6 +247,10 @@ Public Class frmFcmHS1KCal
 
         _load = dataPacket.w
 
+    End Sub
+
+    Private Sub frmFcmHS1KCal_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If _sensor IsNot Nothing Then RemoveHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
     End Sub
 
     Private Sub TimerDisplay_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerDisplay.Tick

@@ -83,6 +83,45 @@ Public Class FcmTests
     End Sub
 
     <Fact>
+    Public Sub FazUnitsAndCapacityBurnsReportWhetherTheyWereWritten()
+        Dim sensor As clsLsFcmHs1KCalibrate, other As clsLsFcmCalibrate
+        Using device As New SimulatedDevice("DI-1000")
+            sensor = Open(device)
+            other = New clsLsFcmCalibrate(device.PortName, 9600, clsLsDevice.Enum_LsDevice.FCM, "")
+            Assert.True(other.BurnFAZ(1234))
+            Assert.True(sensor.BurnFAZ(4321))
+            sensor.BurnUnitsAndCapacity("KG", 50)
+            Dim p = Stored(sensor)
+            Assert.Equal({"4321", "KG", "50.00"}, {p("FAZ"), p("UNITS"), p("LC")})
+            Assert.Equal(50, sensor.LoadCapacity)
+        End Using
+        ' With the device gone, the port doesn't open and the burn says so.
+        Assert.ThrowsAny(Of Exception)(Sub() sensor.BurnUnitsAndCapacity("N", 20))
+        Assert.ThrowsAny(Of Exception)(Sub() other.BurnUnitsAndCapacity("N", 20))
+        Assert.Equal(50, sensor.LoadCapacity)
+    End Sub
+
+    <Fact>
+    Public Sub LiveLoadIsStreamedAndEachStartTimesItsOwnPackets()
+        Using device As New SimulatedDevice("DI-1000")
+            Dim sensor = Open(device)
+            Dim packets As New List(Of clsLsFcmHs1KCalibrate.STRUCT_DATA_PACKET)
+            AddHandler sensor.WData_Received, Sub(id, packet) packets.Add(packet)
+            device.Load = 25
+            sensor.StartQuery(clsLsFcmHs1KCalibrate.ENUM_QUERY_TYPE.load)
+            Threading.Thread.Sleep(2000)
+            sensor.StopQuery()
+            Assert.Equal(25, packets.Last.w, 2)
+            packets.Clear()
+            sensor.StartQuery(clsLsFcmHs1KCalibrate.ENUM_QUERY_TYPE.load)
+            Threading.Thread.Sleep(500)
+            Dim seen = Date.Now
+            sensor.StopQuery()
+            Assert.True(packets.First.timeStamp <= seen, "packet of " & packets.First.timeStamp.ToString("HH:mm:ss.fff") & ", seen at " & seen.ToString("HH:mm:ss.fff"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FirmwareVersionIsTheTextAfterVersion()
         Using device As New SimulatedDevice("DI-100")
             Assert.Equal("1.20", Open(device).ReadFirmwareVersion())
