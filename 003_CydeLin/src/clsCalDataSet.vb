@@ -439,9 +439,11 @@ Public Class clsCalDataSet
     ' The piecewise fit uses only the up-only points and needs at least 3 of them.
     _pwlFit = CType(ComputePwlFit(lstCUpOnly, lstLoadUpOnly, sensorCapacity), LvPwl1Way)
 
-    ' Nonlinearity comes from the up-only fits. Orders 2 and 3 stay 0 unless the up-only points
-    ' number more than 2 or 3.
-    _stats.o1nl = _lFitUpOnly.FullScaleErrorPercent
+    ' Nonlinearity comes from the up-only fits. Each order stays 0 unless the up-only points number
+    ' more than the order, so a run that only falls, keeping one up-only point, leaves all three 0.
+    If lstLoadUpOnly.Count > 1 Then
+      _stats.o1nl = _lFitUpOnly.FullScaleErrorPercent
+    End If
     If lstLoadUpOnly.Count > 2 Then
       _stats.o2nl = _qFitUpOnly.FullScaleErrorPercent
     End If

@@ -130,6 +130,9 @@ Public Class clsLsDevices
             End Try
         Next
 
+        objReturnCollection.Dispose()
+        searcher.Dispose()
+
         '---------
         ' rf system uses to ftdi chip for serial communication
 
@@ -180,6 +183,8 @@ Public Class clsLsDevices
 
             End Try
         Next
+        objReturnCollection.Dispose()
+        searcher.Dispose()
     End Sub
 
     '----------------------

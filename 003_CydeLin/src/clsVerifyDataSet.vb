@@ -244,8 +244,8 @@ Public Class clsVerifyDataSet
     End Sub
 
     ''' <summary>
-    ''' Records only applied load, sensed load and error; CC, CX, CR, TC and WS get no entry for
-    ''' this point.
+    ''' Records applied load, sensed load and error; CC, CX, CR, TC and WS get 0 for this point, so
+    ''' every list keeps one entry per point.
     ''' </summary>
     Public Sub AddPoint(appliedLoad As Double, sensedLoad As Double)
         Dim errPercent As Double
@@ -264,7 +264,12 @@ Public Class clsVerifyDataSet
         ' Add a verification point to the running data set
         '-------------------------------------------------------------
         _appliedLoad.Add(appliedLoad)
+        _cc.Add(0)
+        _cx.Add(0)
+        _cr.Add(0)
+        _tc.Add(0)
         _sensedLoad.Add(sensedLoad)
+        _ws.Add(0)
         _fsErrorPercent.Add(errPercent)
 
         '--------------------------------------------------
@@ -305,6 +310,8 @@ Public Class clsVerifyDataSet
             ' CDate, which use the current culture.
             .WriteString("DateTime", Now.ToString)
             .WriteInteger("nPoint", Me.PointCount)
+            ' The capacity that the error percents are worked out from.
+            .WriteString("Capacity", _sensorCapacity.ToString)
 
             '------------------------------------------------------
             ' Write the data points
@@ -363,6 +370,9 @@ Public Class clsVerifyDataSet
                     End If
                     ' Sets saved without a direction read back as Compression.
                     cal.LoadDirection = .GetString("LoadDirection", "Compression")
+                    ' The saved capacity comes first, so AddPoint's error percents use it; a set
+                    ' saved without one reads back with the default 1.
+                    cal.SensorCapacity = .GetDouble("Capacity", 1)
 
                     '-----------------------------------------------
                     ' Get the number of points in the data set
@@ -377,8 +387,6 @@ Public Class clsVerifyDataSet
                             For ix As Short = 0 To nPoint - 1
                                 ' Arguments follow AddPoint's order: L, CC, CX, CR, TC, then WH as
                                 ' sensed load and WS as smoothing. A missing key reads as 0.
-                                ' SensorCapacity is still the default 1 here, so the error
-                                ' percents recomputed by AddPoint use that value.
                                 cal.AddPoint(.GetDouble("L" & ix, 0), _
                                              .GetDouble("CC" & ix, 0), _
                                              .GetDouble("CX" & ix, 0), _

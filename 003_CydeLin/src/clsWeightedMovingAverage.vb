@@ -45,8 +45,9 @@ Public Class clsWeightedMovingAverage
                 _average = _runningSum / _numbers.Count ' During initialization, the number of samples varies
             Else
                 ' Deviations at or above the threshold count as events in their direction;
-                ' same-direction events accumulate and an opposite one cancels one.
+                ' same-direction events accumulate and an opposite one starts a new count.
                 If Math.Abs(x - _average) >= _threshold Then
+                    If Math.Sign(x - _average) <> Math.Sign(_eventCount) Then _eventCount = 0
                     _eventCount += Math.Sign(x - _average)
                 Else
                     _eventCount = 0

@@ -55,6 +55,7 @@ Public Class iLoadSensor
         Dim k1 As Double
         Dim n0 As Double
         Dim n1 As Double
+        Dim n2 As Double
         Dim p0 As Double
         Dim p1 As Double
     End Structure
@@ -559,9 +560,9 @@ gotIt:
             End If
             If s.Length Then
                 sb.AppendLine("SN2 " & s)
-                _burntCoeff.n1 = Val(s)
+                _burntCoeff.n2 = Val(s)
             Else
-                _burntCoeff.n1 = 0
+                _burntCoeff.n2 = 0
             End If
 
             s = ReadBurntValue("SK0" & vbCr, String.Empty)
@@ -1102,7 +1103,11 @@ gotIt:
                     End If
                 Catch ex As Exception
                 Finally
-                    SerialPortSlowWrite(_o0w1)
+                    ' StopQuery may have closed the port meanwhile; the poll is then not sent.
+                    Try
+                        SerialPortSlowWrite(_o0w1)
+                    Catch ex As Exception
+                    End Try
                 End Try
             Case ENUM_QUERY_TYPE.loadFromCounts
 
@@ -1265,8 +1270,8 @@ gotIt:
                         Next i
                         Select Case _firmware
                             Case ENUM_FIRMWARE_VERSION.v8D, ENUM_FIRMWARE_VERSION.v9C, ENUM_FIRMWARE_VERSION.v9E, ENUM_FIRMWARE_VERSION.vCSD, ENUM_FIRMWARE_VERSION.DQ4000, ENUM_FIRMWARE_VERSION.v9P
-                                ' w0Avg is fed here, but the load is not returned.
-                                w0Avg.NewValue(Val(strbits(5)))
+                                ' w0Avg is fed when the load field is there, but the load is not returned.
+                                If strbits.Length > 5 Then w0Avg.NewValue(Val(strbits(5)))
                             Case Else
                         End Select
                         c += 1

@@ -25,9 +25,14 @@ Namespace System.Management
 
     Public Class ManagementObjectCollection
         Inherits List(Of ManagementObject)
+        Implements IDisposable
+        ' Holds no handle here.
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 
     Public Class ManagementObjectSearcher
+        Inherits ComponentModel.Component
         Public Sub New(ByVal scope As ManagementScope, ByVal query As ObjectQuery)
         End Sub
 

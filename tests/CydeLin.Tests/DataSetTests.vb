@@ -60,6 +60,8 @@ Public Class DataSetTests
     <Fact>
     Public Sub CalibrationRulesAndErrors()
         Assert.False(CalSet(10).ComputeStatistics(100))
+        ' A run that only falls keeps one up-only point, too few for any up-only fit.
+        Assert.True(CalSet(100, 50, 0).ComputeStatistics(100))
         Dim cal = CalSet(0, 50, 100)
         cal.ComputeStatistics(100)
         Assert.Throws(Of ArgumentException)(Function() cal.ComputeLoadFromCounts(C(10), CType(9, LvCurveFit.Enum_FIT_TYPE)))
@@ -101,7 +103,15 @@ Public Class DataSetTests
         Assert.Equal({502.0, -997, 1001}, {back.O0W1(0), back.O0W1(1), back.O0W1(2)})
         Assert.Equal(C(500), back.CC(0))
         Assert.Equal("Tension", back.LoadDirection)
+        ' The errors read back are in percent of the capacity that was saved.
+        Assert.True(back.ComputeStatistics())
+        Assert.Equal(0.3, back.MaxErrPercent, 9)
         Assert.Null(clsVerifyDataSet.ReadVerifyDataSetFromIniFile("V2", clsGlobals.Enum_SENSOR_OUTPUT.Digital))
+        ' A point of loads alone is saved too, with no counts.
+        Dim loadsOnly As New clsVerifyDataSet("V3", clsGlobals.Enum_SENSOR_OUTPUT.Digital) With {.SensorCapacity = 100}
+        loadsOnly.AddPoint(50, 50.2)
+        Assert.True(loadsOnly.WriteVerifyDataSetToIniFile())
+        Assert.Equal(50.2, clsVerifyDataSet.ReadVerifyDataSetFromIniFile("V3", clsGlobals.Enum_SENSOR_OUTPUT.Digital).O0W1(0))
     End Sub
 
     <Fact>
@@ -116,9 +126,9 @@ Public Class DataSetTests
         Assert.Equal(15, avg.Average)
         avg.NewValue(16)
         Assert.Equal(16.5, avg.Average)
-        ' A spike down cancels the spike up, and that sample is taken: (10 + 20 + 16 - 100) / 4.
+        ' A spike down right after a spike up is a spike too, and the average holds.
         avg.NewValue(100) : avg.NewValue(-100)
-        Assert.Equal(-13.5, avg.Average)
+        Assert.Equal(16.5, avg.Average)
         For i = 1 To 3
             avg.NewValue(60)
         Next

@@ -268,6 +268,9 @@ Public Class MainWindowTests
         w.txtCla.Text = "3" : w.cmdBurnCla_Click()
         w.txtN0.Text = "0.1" : w.txtN1.Text = "0.2" : w.txtN2.Text = "0.3" : w.txtCta.Text = "0.25"
         w.cmdBurnN0N1_Click()
+        ' v9C keeps n0 and n1 in CN1 and CN2, read back as SN1 and SN2.
+        w.cmdReadCoefficients_Click(Nothing, Nothing)
+        Assert.Equal({0.1, 0.2}, {w._sensor.BurntCoeff.n1, w._sensor.BurntCoeff.n2})
         ReadPoints(w, d, 0)
         w.cmdCompute_Click(Nothing, Nothing)
         Assert.False(w.cmdBurn.Enabled Or w.verCtl.Enabled Or w.cmdFaz.Enabled)
