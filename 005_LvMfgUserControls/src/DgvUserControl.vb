@@ -31,9 +31,9 @@ Public Class DgvUserControl
     ''' existing columns and rows.
     ''' </summary>
     Public Sub SetInputMode(ByVal mode As Enum_MODE)
-        Dim colName() As String = {""}
-        ' Only these five modes list AppliedLoad and CC, which the end of this method looks up by
-        ' name.
+        Dim colName() As String = {"AppliedLoad;Applied", "CC"}
+        ' Every mode lists AppliedLoad and CC, which the end of this method looks up by name; a mode
+        ' with no case of its own keeps these two.
         Select Case mode
             Case Enum_MODE.calibrateiLoad
                 ' Each entry is Name;HeaderText. An entry without a semicolon uses its name as the
@@ -77,7 +77,8 @@ Public Class DgvUserControl
             End With
         Next
         With dgv
-            Dim index As Integer
+            ' A second call numbers its rows on from the ones already there.
+            Dim index As Integer = .Rows.Count
             For i = 0 To 49
                 .Rows.Add()
                 .Rows(index).Cells(0).Value = "Read"

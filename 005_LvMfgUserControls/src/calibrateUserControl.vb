@@ -440,7 +440,7 @@ Public Class calibrateUserControl
                     lblCX.Visible = False
                     lblCr.Visible = False
                     lblTC.Visible = False
-            End Select
+        End Select
             .ResumeLayout()
         End With
         ' Back colours were set to visible shades in the designer; they are cleared once the rows
@@ -903,7 +903,9 @@ Public Class calibrateUserControl
                 Loop
                 rd.Close()
             Catch ex As Exception
-
+                ' The loads were cleared first, so the operator is told that the profile did not
+                ' load.
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
         End Using
     End Sub
@@ -980,21 +982,29 @@ Public Class calibrateUserControl
         ' Only records the request; TimerIpc_Tick performs the click on the UI thread. A second
         ' request before the next tick replaces the first. The load written comes from
         ' _gIpcAppliedLoad.
-        TimerIpc.Tag = CType(pointNo, String)
+        SyncLock TimerIpc
+            TimerIpc.Tag = CType(pointNo, String)
+        End SyncLock
     End Sub
     Private Sub _ipcObj_EvTareSensor() Handles _ipcObj.EvTareSensor
-        ' Remote-driven reads never ask before overwriting. This class never sets
-        ' _confirmOverwrite back to True.
+        ' Remote-driven reads never ask before overwriting; TimerIpc_Tick turns the prompt back
+        ' on once the remote read is done.
         _confirmOverwrite = False
-        TimerIpc.Tag = "0"
+        SyncLock TimerIpc
+            TimerIpc.Tag = "0"
+        End SyncLock
     End Sub
     Private Sub TimerIpc_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerIpc.Tick
-        ' Idle ticks leave the overwrite prompt on; only a remote request turns it off.
+        ' Idle ticks leave the overwrite prompt on; a remote request turns it off for its own read.
         If CStr(TimerIpc.Tag) = "-1" Then Exit Sub
         _confirmOverwrite = False
-        Dim i As Short = CType(Val(TimerIpc.Tag), Short)
-        ' Reset before acting, so each request is performed once.
-        TimerIpc.Tag = "-1"
+        Dim i As Short
+        ' Reset before acting, so each request is performed once; a request that arrives meanwhile
+        ' waits for the next tick.
+        SyncLock TimerIpc
+            i = CType(Val(TimerIpc.Tag), Short)
+            TimerIpc.Tag = "-1"
+        End SyncLock
         Select Case i
             Case -1
             Case 0
@@ -1006,6 +1016,7 @@ Public Class calibrateUserControl
                 _gIpcAppliedLoad = 0
                 _cmdRead(CInt(i)).PerformClick()
         End Select
+        _confirmOverwrite = True
     End Sub
     Private Sub chkOffset_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles chkOffset.MouseUp
         ' Right-click toggles the offset base; red text marks OffsetFromPrevious. A left click
@@ -1042,7 +1053,7 @@ Public Class calibrateUserControl
 
                                 _lblCROffset(CInt(i)).Text = (Val(CR(i)) - Val(CR(0))).ToString("0")
 
-                                _lblTCOffset(CInt(i)).Text = (Val(TC(i)) - Val(TC(0))).ToString("0")
+                                _lblTCOffset(CInt(i)).Text = (Val(TC(i)) - Val(TC(0))).ToString("0.00")
                             ElseIf _offsetState = Enum_OFFSET.OffsetFromPrevious Then
                                 _lblCCOffset(CInt(i)).Text = (Val(CC(i)) - Val(CC(i - 1))).ToString("0")
 
@@ -1050,7 +1061,7 @@ Public Class calibrateUserControl
 
                                 _lblCROffset(CInt(i)).Text = (Val(CR(i)) - Val(CR(i - 1))).ToString("0")
 
-                                _lblTCOffset(CInt(i)).Text = (Val(TC(i)) - Val(TC(i - 1))).ToString("0")
+                                _lblTCOffset(CInt(i)).Text = (Val(TC(i)) - Val(TC(i - 1))).ToString("0.00")
                             End If
                     End Select
                 End If
@@ -1093,12 +1104,14 @@ Public Class calibrateUserControl
             Exit Sub
         End If
         Dim i As Short
+        ' Rows past the last are neither filled nor read.
+        Dim count As Integer = Math.Min(_countReadingsToTake, _maxCalibrationPoints - src)
         ' Copy applied load to other loads
-        For i = 1 To _countReadingsToTake - 1
+        For i = 1 To count - 1
             _txtLoad(src + i).Text = _txtLoad(src).Text
         Next
         ' Now initiate reading that many times
-        For i = 0 To _countReadingsToTake - 1
+        For i = 0 To count - 1
             ' Each read goes through the wait countdown, so the readings are spaced by
             ' _waitTimeSec.
             ProcessReadButtonClick(_cmdRead(src + i))

@@ -24,6 +24,16 @@ Public Class ControlTests
                  Answer("OK")
                  read.PerformClick()
                  Assert.Equal({1US, 1US}, _reads)
+                 ' Read 3 Times on the next-to-last row reads the two rows that there are.
+                 Answer("OK=0")
+                 CType(Field(c, "_mnuSetWaitTime"), ToolStripMenuItem).PerformClick()
+                 c(9) = "5"
+                 ' The message of a right-click on the row's Read opens its menu.
+                 Dim read9 As Button = Find(Of Button)(c, "cmdRead9")
+                 GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(read9, {Message.Create(read9.Handle, &H7B, IntPtr.Zero, New IntPtr(-1))})
+                 CType(Field(c, "_mnuReadNTimes"), ToolStripMenuItem).PerformClick()
+                 Assert.Equal({1US, 1US, 9US, 10US}, _reads)
+                 Assert.Equal("5", c(10))
              End Sub)
     End Sub
 
@@ -146,13 +156,19 @@ Public Class ControlTests
         waitForReads(2)
         Assert.Equal({3US, 0US}, _reads)
         OnUi(Sub() Assert.Equal("55", Host(3)))
+        ' A read of the operator's own asks again.
+        OnUi(Sub()
+                 Answer("Cancel")
+                 Find(Of Button)(Host, "cmdRead1").PerformClick()
+             End Sub)
+        Assert.Equal({3US, 0US}, _reads)
     End Sub
 
     <Fact>
     Public Sub DgvUserControlModesReadValidationAndClear()
         OnUi(Sub()
                  For Each mode In {DgvUserControl.Enum_MODE.calibrateiLoad, DgvUserControl.Enum_MODE.verifyiLoad, DgvUserControl.Enum_MODE.calibrateFcm,
-                                   DgvUserControl.Enum_MODE.verifyFcm, DgvUserControl.Enum_MODE.calibrateiForce}
+                                   DgvUserControl.Enum_MODE.verifyFcm, DgvUserControl.Enum_MODE.calibrateiForce, DgvUserControl.Enum_MODE.calibrateVoltage}
                      Dim m As New DgvUserControl
                      m.SetInputMode(mode)
                      Assert.Equal(50US, m.MaxPoints)
