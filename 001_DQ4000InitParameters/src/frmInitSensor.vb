@@ -52,6 +52,8 @@ Public Class frmInitSensor
             lblMessage.Text = "Port closed"
             SetControlStates()
         Catch ex As Exception
+            MsgBox(ex.Message)
+            SetControlStates()
         End Try
     End Sub
 
@@ -91,9 +93,11 @@ Public Class frmInitSensor
         Dim str As String
 
         Try
-            ' Replies are taken a line at a time up to LF. Any exception, such as the port closing
-            ' mid-read, drops that reply silently.
-            str = _port.ReadTo(vbLf)
+            ' Replies are taken a line at a time up to LF, one reader at a time. Any exception, such
+            ' as the port closing mid-read, drops that reply silently.
+            SyncLock _objLock
+                str = _port.ReadTo(vbLf)
+            End SyncLock
             str = str.Trim
 
             'don't bother updating the display if it was an "A"cknowledge
@@ -129,6 +133,7 @@ Public Class frmInitSensor
                     End While
                 End Using
             End If
+            .Dispose()
         End With
     End Sub
 

@@ -73,7 +73,7 @@ Public Class LvPwl2Way
     Overloads Function y(x As Double, direction As Enum_CurveToUse) As Double
         Try
             ' Any value other than XGoingUp, including 0, uses the falling curve. If interpolation
-            ' throws, the message is shown and the function returns 0.
+            ' throws, as before a successful Fit, the message is shown and the error passed on.
             Select Case direction
                 Case Enum_CurveToUse.XGoingUp
                     Return _imUpOnly.Interpolate(x)
@@ -82,6 +82,7 @@ Public Class LvPwl2Way
             End Select
         Catch e As Exception
             MsgBox(e.Message)
+            Throw
         End Try
     End Function
 
