@@ -76,8 +76,8 @@ Public Class DeviceTests
     <Fact>
     Public Sub CountsAndLoadAreAveragedFromThePolls()
         Using iLoad As New SimulatedDevice("iLoad-v9C"), dq As New SimulatedDevice("DQ4000")
-            File.WriteAllText(iLoad.LoadFile, "25")
-            File.WriteAllText(dq.LoadFile, "-40")
+            iLoad.Load = 25
+            dq.Load = -40
             Dim sensor As New iLoadSensor(iLoad.PortName, 9600)
             Assert.Equal({1250000.0, 4000000, 1000000, 23.5}, sensor.GetCalibrationCounts())
             Assert.Equal(25, sensor.ReadO0W1(), 6)

@@ -33,7 +33,7 @@ Public Class FcmTests
                 Dim sensor = Open(device)
                 Dim counts(1) As Long
                 counts(0) = CLng(sensor.ReadO0S1())
-                File.WriteAllText(device.LoadFile, "50")
+                device.Load = 50
                 counts(1) = CLng(sensor.ReadO0S1())
                 Dim mv As Double
                 ' The DI-1000's is only computed.

@@ -1,5 +1,3 @@
-Imports System.Diagnostics
-
 ''' <summary>
 ''' The main window's jobs, through its own handlers, on simulated sensors (stubs/DeviceSimulator)
 ''' whose received lines are kept, so the commands that a job sends can be checked.
