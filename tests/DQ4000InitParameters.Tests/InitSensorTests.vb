@@ -26,7 +26,7 @@ Public Class InitSensorTests
             form.cmbPort.SelectedItem = device.PortName
             form.cmbBaud.SelectedItem = "9600"
             ' As Open Settings File loads it.
-            Dim lines = File.ReadAllLines(Path.Combine(SimulatedDevice.Root, "001_DQ4000InitParameters", "example", "DQ4000.TXT"))
+            Dim lines = File.ReadAllLines(Path.Combine(SimulatedDevice.Root, "DQ4000InitParameters", "example", "DQ4000.TXT"))
             form.txtWrite.Text = String.Concat(lines.Select(Function(l) l.Trim & vbNewLine))
 
             form.cmdOpen.PerformClick()
