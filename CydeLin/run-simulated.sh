@@ -7,7 +7,7 @@
 set -euo pipefail
 cd "$(dirname "$0")/.."
 [ -e /dev/snd ] || export ALSA_CONFIG_PATH=$PWD/alsa-null.conf
-dotnet build 003_CydeLin/src -nologo -v q -clp:ErrorsOnly
+dotnet build CydeLin/src -nologo -v q -clp:ErrorsOnly
 dotnet build stubs/DeviceSimulator -nologo -v q -clp:ErrorsOnly
 pids=()
 trap 'kill "${pids[@]}" 2>/dev/null' EXIT
@@ -20,4 +20,4 @@ if [ -z "${DISPLAY:-}" ]; then
   openbox & pids+=($!)
 fi
 while [ ! -e /dev/ttyUSB20 ] || [ ! -e /dev/ttyUSB21 ]; do sleep 0.2; done
-mono 003_CydeLin/src/bin/Debug/CydeLin.exe "$@"
+mono CydeLin/src/bin/Debug/CydeLin.exe "$@"
