@@ -1,4 +1,25 @@
-Partial Class Hourglass
+Public Class Hourglass
+    Private Shared _counter As UInt32 = 0
+
+    Sub New()
+    End Sub
+    ''' <summary>
+    ''' Calls nest: the default cursor returns only after a Release for every Show, or when forced.
+    ''' </summary>
+    Shared Sub Show()
+        _counter += 1
+        Cursor.Current = Cursors.WaitCursor
+    End Sub
+
+    Shared Sub Release(Optional ByVal forceToDefault As Boolean = False)
+        If forceToDefault Then
+            _counter = 0
+        ElseIf _counter > 0 Then
+            _counter -= 1
+        End If
+
+        If _counter = 0 Then Cursor.Current = Cursors.Default
+    End Sub
 
     Shared iCount_ As Short
 
