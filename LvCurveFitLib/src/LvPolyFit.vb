@@ -84,7 +84,6 @@ Public MustInherit Class LvPolyFit
         Dim sumYs = 0.0
         Dim sumSquareOfDiffFromMean = 0.0
         Dim sumSquareOfDiffFromBestFit = 0.0
-        Dim YSqOfDiffBetweenYEstAndYData As Double
 
         For i As UShort = LBound(_x) To UBound(_x)
             sumXs += _x(i)
@@ -94,8 +93,7 @@ Public MustInherit Class LvPolyFit
         xMean = sumXs / _x.Length
         For i As UShort = LBound(_x) To UBound(_x)
             sumSquareOfDiffFromMean += Math.Pow((_y(i) - yMean), 2)
-            YSqOfDiffBetweenYEstAndYData = y(_x(i))
-            sumSquareOfDiffFromBestFit += Math.Pow((YSqOfDiffBetweenYEstAndYData - yMean), 2)
+            sumSquareOfDiffFromBestFit += Math.Pow((y(_x(i)) - yMean), 2)
         Next
         Return sumSquareOfDiffFromBestFit / sumSquareOfDiffFromMean
     End Function

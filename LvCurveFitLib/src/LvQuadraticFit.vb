@@ -16,23 +16,16 @@ Public Class LvQuadraticFit
         Const order = 2
         Dim k(order - 1) As Double
         Dim v_count As UShort = _x.Length
-        ' These locals shadow the member function y inside this method.
-        Dim x(v_count - 1) As Double
-        Dim y(v_count - 1) As Double
-        For i As UShort = 0 To x.Length - 1
-            x(i) = _x(i)
-            y(i) = _y(i)
-        Next
         Dim values = Matrix.CreateMatrixData(v_count, order + 1)
         ' Each row holds x², x, 1, so the solved column comes out highest power first.
         For i As UShort = 0 To v_count - 1
             values(i)(order) = 1
             For j As Int16 = order - 1 To 0 Step -1
-                values(i)(j) = values(i)(j + 1) * x(i)
+                values(i)(j) = values(i)(j + 1) * _x(i)
             Next
         Next
         Try
-            Dim vvm As New Matrix(y, y.Length)    'put into matrix
+            Dim vvm As New Matrix(_y, _y.Length)    'put into matrix
             Dim m As New Matrix(values)
             ' A non-square system is solved in the least-squares sense.
             Dim M_solve_vvm As Matrix = m.Solve(vvm)
