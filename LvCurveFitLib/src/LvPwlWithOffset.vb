@@ -14,11 +14,11 @@ Public Class LvPwlWithOffset
     End Sub
 
     ''' <summary>
-    ''' Shifts every x by the same amount so the first x becomes xAtAtare, then refits. For example,
+    ''' Shifts every x by the same amount so the first x becomes xAtTare, then refits. For example,
     ''' a first x of 2 and a tare of 5 shift all x by +3.
     ''' </summary>
-    Sub Tare(xAtAtare As Double)
-        Dim xShift As Double = xAtAtare - _xv(0)
+    Sub Tare(xAtTare As Double)
+        Dim xShift As Double = xAtTare - _xv(0)
         For i As UShort = 0 To _xv.Count - 1
             _xv(i) += xShift
         Next
