@@ -138,7 +138,7 @@ Public Class frmInitSensor
     End Sub
 
 
-    Private Sub frmSensorWrite_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmInitSensor_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim str As String
 
         'put application name and version on form
