@@ -172,14 +172,13 @@ Public Class frmInitSensor
             Next
 
         Else
-            Dim s As String = str 'send one character at a time
             Dim ch As Char
 
             ' Pacing per character: 16 ms at 230400 baud, 4 ms otherwise. For example, a
             ' 20-character line at 9600 takes 20*4 + 500 = 580 ms, plus 100 ms in ShowStatus, all
             ' on the UI thread.
-            For i As Integer = 0 To s.Length - 1
-                ch = s(i)
+            For i As Integer = 0 To str.Length - 1 'send one character at a time
+                ch = str(i)
                 _port.Write(ch)
                 If Val(cmbBaud.Text) = 230400 Then
                     Thread.Sleep(16)
