@@ -22,7 +22,7 @@ Partial Class DgvUserControl
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Dim cellStyleLeft As New System.Windows.Forms.DataGridViewCellStyle()
+        Dim alternatingRowStyle As New System.Windows.Forms.DataGridViewCellStyle()
         Me.dgv = New System.Windows.Forms.DataGridView()
         CType(Me.dgv, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -32,8 +32,8 @@ Partial Class DgvUserControl
         Me.dgv.AllowUserToAddRows = False
         Me.dgv.AllowUserToDeleteRows = False
         Me.dgv.AllowUserToOrderColumns = True
-        cellStyleLeft.BackColor = System.Drawing.Color.MintCream
-        Me.dgv.AlternatingRowsDefaultCellStyle = cellStyleLeft
+        alternatingRowStyle.BackColor = System.Drawing.Color.MintCream
+        Me.dgv.AlternatingRowsDefaultCellStyle = alternatingRowStyle
         Me.dgv.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dgv.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgv.EditMode = System.Windows.Forms.DataGridViewEditMode.EditOnEnter

@@ -848,10 +848,10 @@ Public Class calibrateUserControl
     ''' the operator answers Yes. Sensor readings and offsets are cleared in both cases.
     ''' </summary>
     Private Function ClearLoads(ByVal confirm As Boolean)
-        Dim loadLoad As Boolean
+        Dim clearLoad As Boolean
         If confirm Then
             Dim dr As MsgBoxResult = MsgBox("Ok to clear load entries?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo)
-            loadLoad = dr = MsgBoxResult.Yes
+            clearLoad = dr = MsgBoxResult.Yes
         End If
         Dim i As UInt16
         For i = 0 To CUShort(_txtCC.Length - 1)
@@ -869,8 +869,8 @@ Public Class calibrateUserControl
             _lblCXOffset(i).Text = CType(IIf(i = 0, "0", String.Empty), String)
             _lblCROffset(i).Text = CType(IIf(i = 0, "0", String.Empty), String)
             _lblTCOffset(i).Text = CType(IIf(i = 0, "0", String.Empty), String)
-            ' AndAlso binds tighter than OrElse: (confirm AndAlso loadLoad) OrElse Not confirm.
-            If confirm AndAlso loadLoad OrElse Not confirm Then
+            ' AndAlso binds tighter than OrElse: (confirm AndAlso clearLoad) OrElse Not confirm.
+            If confirm AndAlso clearLoad OrElse Not confirm Then
                 _txtLoad(i).Clear()
             End If
         Next
