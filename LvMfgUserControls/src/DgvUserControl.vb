@@ -113,7 +113,7 @@ Public Class DgvUserControl
             ' Rows past the end read as "0" and writes to them are ignored. Negative indexes are
             ' not checked.
             If index > dgv.Rows.Count - 1 Then
-                Return CStr(0)
+                Return "0"
             Else
                 Return CStr(dgv.Rows(index).Cells(colName).Value)
             End If
@@ -126,7 +126,7 @@ Public Class DgvUserControl
     Default Public Property Reading(ByVal index As Integer, ByVal colIndex As Integer) As String
         Get
             If index > dgv.Rows.Count - 1 Then
-                Return CStr(0)
+                Return "0"
             Else
                 Return CStr(dgv.Rows(index).Cells(colIndex).Value)
             End If

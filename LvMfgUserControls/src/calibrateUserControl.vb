@@ -105,22 +105,22 @@ Public Class calibrateUserControl
         End If
         Dim ctr As UInt16
         For ctr = 0 To CUShort(_txtCC.Length - 1)
-            _txtCC(CInt(ctr)).Clear()
-            _txtCX(CInt(ctr)).Clear()
-            _txtCR(CInt(ctr)).Clear()
-            _txtTC(CInt(ctr)).Clear()
-            _txtWS(CInt(ctr)).Clear()
-            _txtWH(CInt(ctr)).Clear()
-            _txtHError(CInt(ctr)).Clear()
-            _txtSError(CInt(ctr)).Clear()
-            _txtHError(CInt(ctr)).BackColor = Color.FromKnownColor(KnownColor.ButtonFace)
-            _txtSError(CInt(ctr)).BackColor = Color.FromKnownColor(KnownColor.ButtonFace)
-            _lblCCOffset(CInt(ctr)).Text = CType(IIf(ctr = 0, "0", String.Empty), String)
-            _lblCXOffset(CInt(ctr)).Text = CType(IIf(ctr = 0, "0", String.Empty), String)
-            _lblCROffset(CInt(ctr)).Text = CType(IIf(ctr = 0, "0", String.Empty), String)
-            _lblTCOffset(CInt(ctr)).Text = CType(IIf(ctr = 0, "0", String.Empty), String)
+            _txtCC(ctr).Clear()
+            _txtCX(ctr).Clear()
+            _txtCR(ctr).Clear()
+            _txtTC(ctr).Clear()
+            _txtWS(ctr).Clear()
+            _txtWH(ctr).Clear()
+            _txtHError(ctr).Clear()
+            _txtSError(ctr).Clear()
+            _txtHError(ctr).BackColor = Color.FromKnownColor(KnownColor.ButtonFace)
+            _txtSError(ctr).BackColor = Color.FromKnownColor(KnownColor.ButtonFace)
+            _lblCCOffset(ctr).Text = CType(IIf(ctr = 0, "0", String.Empty), String)
+            _lblCXOffset(ctr).Text = CType(IIf(ctr = 0, "0", String.Empty), String)
+            _lblCROffset(ctr).Text = CType(IIf(ctr = 0, "0", String.Empty), String)
+            _lblTCOffset(ctr).Text = CType(IIf(ctr = 0, "0", String.Empty), String)
             If clearLoad Then
-                _txtLoad(CInt(ctr)).Clear()
+                _txtLoad(ctr).Clear()
             End If
         Next
         ' Row 0 is the zero-load point, so its load is always reset to "0" even when loads are
@@ -173,7 +173,7 @@ Public Class calibrateUserControl
                 txt = New TextBox
                 txt.Name = "txtLoad" & i.ToString
                 txt.Tag = CStr(i)
-                txt.Top = CInt(txtLoadTemplate.Top + i * rowHeight - topOffset)
+                txt.Top = txtLoadTemplate.Top + i * rowHeight - topOffset
                 txt.Size = txtLoadTemplate.Size
                 txt.Left = txtLoadTemplate.Left
                 txt.Font = txtLoadTemplate.Font
@@ -185,7 +185,7 @@ Public Class calibrateUserControl
                 txt = New TextBox
                 txt.Name = "txtCC" & i.ToString
                 txt.Tag = CStr(i)
-                txt.Top = CInt(txtCCTemplate.Top + i * rowHeight - topOffset)
+                txt.Top = txtCCTemplate.Top + i * rowHeight - topOffset
                 txt.Size = txtCCTemplate.Size
                 txt.Left = txtCCTemplate.Left
                 txt.Font = txtCCTemplate.Font
@@ -215,7 +215,7 @@ Public Class calibrateUserControl
                 txt = New TextBox
                 txt.Name = "txtCX" & i.ToString
                 txt.Tag = CStr(i)
-                txt.Top = CInt(txtCXTemplate.Top + i * rowHeight - topOffset)
+                txt.Top = txtCXTemplate.Top + i * rowHeight - topOffset
                 txt.Size = txtCXTemplate.Size
                 txt.Left = txtCXTemplate.Left
                 txt.Font = txtCXTemplate.Font
@@ -238,7 +238,7 @@ Public Class calibrateUserControl
                 txt = New TextBox
                 txt.Name = "txtCR" & i.ToString
                 txt.Tag = CStr(i)
-                txt.Top = CInt(txtCRTemplate.Top + i * rowHeight - topOffset)
+                txt.Top = txtCRTemplate.Top + i * rowHeight - topOffset
                 txt.Size = txtCRTemplate.Size
                 txt.Left = txtCRTemplate.Left
                 txt.Font = txtCRTemplate.Font
@@ -261,7 +261,7 @@ Public Class calibrateUserControl
                 txt = New TextBox
                 txt.Name = "txtTC" & i.ToString
                 txt.Tag = CStr(i)
-                txt.Top = CInt(txtTCTemplate.Top + i * rowHeight - topOffset)
+                txt.Top = txtTCTemplate.Top + i * rowHeight - topOffset
                 txt.Size = txtTCTemplate.Size
                 txt.Left = txtTCTemplate.Left
                 txt.Font = txtTCTemplate.Font
@@ -284,7 +284,7 @@ Public Class calibrateUserControl
                 txt = New TextBox
                 txt.Name = "txtWS" & i.ToString
                 txt.Tag = CStr(i)
-                txt.Top = CInt(txtWSoftwareTemplate.Top + i * rowHeight - topOffset)
+                txt.Top = txtWSoftwareTemplate.Top + i * rowHeight - topOffset
                 txt.Size = txtWSoftwareTemplate.Size
                 txt.Left = txtWSoftwareTemplate.Left
                 txt.Font = txtWSoftwareTemplate.Font
@@ -297,7 +297,7 @@ Public Class calibrateUserControl
                 txt = New TextBox
                 txt.Name = "txtWH" & i.ToString
                 txt.Tag = CStr(i)
-                txt.Top = CInt(txtWHardwareTemplate.Top + i * rowHeight - topOffset)
+                txt.Top = txtWHardwareTemplate.Top + i * rowHeight - topOffset
                 txt.Size = txtWHardwareTemplate.Size
                 txt.Left = txtWHardwareTemplate.Left
                 txt.Font = txtWHardwareTemplate.Font
@@ -310,7 +310,7 @@ Public Class calibrateUserControl
                 txt = New TextBox
                 txt.Name = "txtErrorS" & i.ToString
                 txt.Tag = CStr(i)
-                txt.Top = CInt(txtSoftwareErrorTemplate.Top + i * rowHeight - topOffset)
+                txt.Top = txtSoftwareErrorTemplate.Top + i * rowHeight - topOffset
                 txt.Size = txtSoftwareErrorTemplate.Size
                 txt.Left = txtSoftwareErrorTemplate.Left
                 txt.Font = txtSoftwareErrorTemplate.Font
@@ -324,7 +324,7 @@ Public Class calibrateUserControl
                 txt = New TextBox
                 txt.Name = "txtErrorH" & i.ToString
                 txt.Tag = CStr(i)
-                txt.Top = CInt(txtHardwareErrorTemplate.Top + i * rowHeight - topOffset)
+                txt.Top = txtHardwareErrorTemplate.Top + i * rowHeight - topOffset
                 txt.Size = txtHardwareErrorTemplate.Size
                 txt.Left = txtHardwareErrorTemplate.Left
                 txt.Font = txtHardwareErrorTemplate.Font
@@ -338,7 +338,7 @@ Public Class calibrateUserControl
                 Dim cmd As New Button
                 cmd.Size = cmdReadTemplate.Size
                 cmd.Left = cmdReadTemplate.Left
-                cmd.Top = CInt(cmdReadTemplate.Top + i * rowHeight - topOffset)
+                cmd.Top = cmdReadTemplate.Top + i * rowHeight - topOffset
                 cmd.Name = "cmdRead" & i.ToString
                 cmd.Text = cmdReadTemplate.Text
                 cmd.Tag = CStr(i)
@@ -396,7 +396,7 @@ Public Class calibrateUserControl
                     lblCX.Visible = False
                     lblCr.Visible = False
                     lblTC.Visible = False
-                    For i = 0 To CShort(_maxCalibrationPoints - 1)
+                    For i = 0 To _maxCalibrationPoints - 1
                         _txtWH(i).Visible = False
                         _txtCX(i).Visible = False
                         _txtCR(i).Visible = False
@@ -536,22 +536,22 @@ Public Class calibrateUserControl
     ''' </summary>
     Default Public Property AppliedLoad(ByVal index As UInt16) As String
         Get
-            Return _txtLoad(CInt(index)).Text.Trim
+            Return _txtLoad(index).Text.Trim
         End Get
         Set(ByVal Value As String)
-            _txtLoad(CInt(index)).Text = Value
+            _txtLoad(index).Text = Value
         End Set
     End Property
     Public Property CC(ByVal index As UInt16) As String
         Get
-            Return _txtCC(CInt(index)).Text.Trim
+            Return _txtCC(index).Text.Trim
         End Get
         Set(ByVal Value As String)
             Dim i As UInt16
             ' Every set recomputes the offset labels for rows 1 onward, stopping at the first row
             ' with no count. Example: counts 1000, 1500, 2100 give offsets 500, 1100 from zero, or
             ' 500, 600 from the previous row.
-            _txtCC(CInt(index)).Text = Value
+            _txtCC(index).Text = Value
             For i = 1 To _maxCalibrationPoints - 1
                 If CC(i) = String.Empty Then
                     Exit Property
@@ -561,15 +561,15 @@ Public Class calibrateUserControl
                             If _offsetState = Enum_OFFSET.OffsetFromZero Then
                                 ' Voltage modes keep six decimals, matching VOLTAGE_FORMAT; count
                                 ' modes round to whole counts. Val turns non-numeric text into 0.
-                                _lblCCOffset(CInt(i)).Text = (Val(CC(i)) - Val(CC(0))).ToString(VOLTAGE_FORMAT)
+                                _lblCCOffset(i).Text = (Val(CC(i)) - Val(CC(0))).ToString(VOLTAGE_FORMAT)
                             ElseIf _offsetState = Enum_OFFSET.OffsetFromPrevious Then
-                                _lblCCOffset(CInt(i)).Text = (Val(CC(i)) - Val(CC(i - 1))).ToString(VOLTAGE_FORMAT)
+                                _lblCCOffset(i).Text = (Val(CC(i)) - Val(CC(i - 1))).ToString(VOLTAGE_FORMAT)
                             End If
                         Case Else
                             If _offsetState = Enum_OFFSET.OffsetFromZero Then
-                                _lblCCOffset(CInt(i)).Text = (Val(CC(i)) - Val(CC(0))).ToString("0")
+                                _lblCCOffset(i).Text = (Val(CC(i)) - Val(CC(0))).ToString("0")
                             ElseIf _offsetState = Enum_OFFSET.OffsetFromPrevious Then
-                                _lblCCOffset(CInt(i)).Text = (Val(CC(i)) - Val(CC(i - 1))).ToString("0")
+                                _lblCCOffset(i).Text = (Val(CC(i)) - Val(CC(i - 1))).ToString("0")
                             End If
                     End Select
                 End If
@@ -578,76 +578,76 @@ Public Class calibrateUserControl
     End Property
     Public Property CX(ByVal index As UInt16) As String
         Get
-            Return _txtCX(CInt(index)).Text.Trim
+            Return _txtCX(index).Text.Trim
         End Get
         Set(ByVal Value As String)
             Dim i As UInt16
-            _txtCX(CInt(index)).Text = Value
+            _txtCX(index).Text = Value
             For i = 1 To _maxCalibrationPoints - 1
                 If CX(i) = String.Empty Then
                     Exit Property
                 Else
                     ' CX, CR and TC offsets are always taken from row 0 here, whatever
                     ' _offsetState is. chkOffset_MouseUp recomputes them per the current state.
-                    _lblCXOffset(CInt(i)).Text = (Val(CX(i)) - Val(CX(0))).ToString("0")
+                    _lblCXOffset(i).Text = (Val(CX(i)) - Val(CX(0))).ToString("0")
                 End If
             Next
         End Set
     End Property
     Public Property CR(ByVal index As UInt16) As String
         Get
-            Return _txtCR(CInt(index)).Text.Trim
+            Return _txtCR(index).Text.Trim
         End Get
         Set(ByVal Value As String)
             Dim i As UInt16
-            _txtCR(CInt(index)).Text = Value
+            _txtCR(index).Text = Value
             For i = 1 To _maxCalibrationPoints - 1
                 If CR(i) = String.Empty Then
                     Exit Property
                 Else
-                    _lblCROffset(CInt(i)).Text = (Val(CR(i)) - Val(CR(0))).ToString("0")
+                    _lblCROffset(i).Text = (Val(CR(i)) - Val(CR(0))).ToString("0")
                 End If
             Next
         End Set
     End Property
     Public Property TC(ByVal index As UInt16) As String
         Get
-            Return _txtTC(CInt(index)).Text.Trim
+            Return _txtTC(index).Text.Trim
         End Get
         Set(ByVal Value As String)
             Dim i As UInt16
-            _txtTC(CInt(index)).Text = Value
+            _txtTC(index).Text = Value
             For i = 1 To _maxCalibrationPoints - 1
                 If TC(i) = String.Empty Then
                     Exit Property
                 Else
-                    _lblTCOffset(CInt(i)).Text = (Val(TC(i)) - Val(TC(0))).ToString("0.00")
+                    _lblTCOffset(i).Text = (Val(TC(i)) - Val(TC(0))).ToString("0.00")
                 End If
             Next
         End Set
     End Property
     Public Property WS(ByVal index As UInt16) As String
         Get
-            Return _txtWS(CInt(index)).Text.Trim
+            Return _txtWS(index).Text.Trim
         End Get
         Set(ByVal Value As String)
-            _txtWS(CInt(index)).Text = Value
+            _txtWS(index).Text = Value
         End Set
     End Property
     Public Property WH(ByVal index As UInt16) As String
         Get
-            Return _txtWH(CInt(index)).Text.Trim
+            Return _txtWH(index).Text.Trim
         End Get
         Set(ByVal Value As String)
-            _txtWH(CInt(index)).Text = Value
+            _txtWH(index).Text = Value
         End Set
     End Property
     Public Property ErrorH(ByVal index As UInt16) As String
         Get
-            Return _txtHError(CInt(index)).Text.Trim
+            Return _txtHError(index).Text.Trim
         End Get
         Set(ByVal value As String)
-            _txtHError(CInt(index)).Text = value
+            _txtHError(index).Text = value
             ' Clearing a value skips the highlight pass, so earlier colours stay until
             ' ClearSensorData or ClearLoads resets them.
             If String.IsNullOrEmpty(value) Then
@@ -685,10 +685,10 @@ Public Class calibrateUserControl
     End Property
     Public Property ErrorS(ByVal index As UInt16) As String
         Get
-            Return _txtSError(CInt(index)).Text.Trim
+            Return _txtSError(index).Text.Trim
         End Get
         Set(ByVal value As String)
-            _txtSError(CInt(index)).Text = value
+            _txtSError(index).Text = value
             If String.IsNullOrEmpty(value) Then
                 Exit Property
             End If
@@ -1012,9 +1012,9 @@ Public Class calibrateUserControl
             Case Is > 0
                 ' The remote load is written into the row before the click, so the load check in
                 ' _cmdReadClick sees it. _gIpcAppliedLoad is then reset to 0.
-                _txtLoad(CInt(i)).Text = CStr(_gIpcAppliedLoad)
+                _txtLoad(i).Text = CStr(_gIpcAppliedLoad)
                 _gIpcAppliedLoad = 0
-                _cmdRead(CInt(i)).PerformClick()
+                _cmdRead(i).PerformClick()
         End Select
         _confirmOverwrite = True
     End Sub
@@ -1041,27 +1041,27 @@ Public Class calibrateUserControl
                     Select Case _mode
                         Case Enum_MODE.verifyVoltage, Enum_MODE.calibrateVoltage, Enum_MODE.displayOnlyVoltage
                             If _offsetState = Enum_OFFSET.OffsetFromZero Then
-                                _lblCCOffset(CInt(i)).Text = (Val(CC(i)) - Val(CC(0))).ToString(VOLTAGE_FORMAT)
+                                _lblCCOffset(i).Text = (Val(CC(i)) - Val(CC(0))).ToString(VOLTAGE_FORMAT)
                             ElseIf _offsetState = Enum_OFFSET.OffsetFromPrevious Then
-                                _lblCCOffset(CInt(i)).Text = (Val(CC(i)) - Val(CC(i - 1))).ToString(VOLTAGE_FORMAT)
+                                _lblCCOffset(i).Text = (Val(CC(i)) - Val(CC(i - 1))).ToString(VOLTAGE_FORMAT)
                             End If
                         Case Else
                             If _offsetState = Enum_OFFSET.OffsetFromZero Then
-                                _lblCCOffset(CInt(i)).Text = (Val(CC(i)) - Val(CC(0))).ToString("0")
+                                _lblCCOffset(i).Text = (Val(CC(i)) - Val(CC(0))).ToString("0")
 
-                                _lblCXOffset(CInt(i)).Text = (Val(CX(i)) - Val(CX(0))).ToString("0")
+                                _lblCXOffset(i).Text = (Val(CX(i)) - Val(CX(0))).ToString("0")
 
-                                _lblCROffset(CInt(i)).Text = (Val(CR(i)) - Val(CR(0))).ToString("0")
+                                _lblCROffset(i).Text = (Val(CR(i)) - Val(CR(0))).ToString("0")
 
-                                _lblTCOffset(CInt(i)).Text = (Val(TC(i)) - Val(TC(0))).ToString("0.00")
+                                _lblTCOffset(i).Text = (Val(TC(i)) - Val(TC(0))).ToString("0.00")
                             ElseIf _offsetState = Enum_OFFSET.OffsetFromPrevious Then
-                                _lblCCOffset(CInt(i)).Text = (Val(CC(i)) - Val(CC(i - 1))).ToString("0")
+                                _lblCCOffset(i).Text = (Val(CC(i)) - Val(CC(i - 1))).ToString("0")
 
-                                _lblCXOffset(CInt(i)).Text = (Val(CX(i)) - Val(CX(i - 1))).ToString("0")
+                                _lblCXOffset(i).Text = (Val(CX(i)) - Val(CX(i - 1))).ToString("0")
 
-                                _lblCROffset(CInt(i)).Text = (Val(CR(i)) - Val(CR(i - 1))).ToString("0")
+                                _lblCROffset(i).Text = (Val(CR(i)) - Val(CR(i - 1))).ToString("0")
 
-                                _lblTCOffset(CInt(i)).Text = (Val(TC(i)) - Val(TC(i - 1))).ToString("0.00")
+                                _lblTCOffset(i).Text = (Val(TC(i)) - Val(TC(i - 1))).ToString("0.00")
                             End If
                     End Select
                 End If
@@ -1079,7 +1079,7 @@ Public Class calibrateUserControl
                 ' Steps beyond the number of rows are dropped.
                 If idx < _txtLoad.Length Then
                     Me.AppliedLoad(idx) = CType(s, String)
-                    idx += CType(1, UInt16)
+                    idx += 1US
                 End If
             Next
         End If
