@@ -837,8 +837,7 @@ Public Class calibrateUserControl
     End Sub
     Private Sub mnuLoadProfile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim mnu As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
-        Dim s As String = mnu.Text
-        ApplyLoadingProfile(s)
+        ApplyLoadingProfile(mnu.Text)
     End Sub
     Private Sub mnuClearLoads_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuClearLoads.Click
         ClearLoads(True)
@@ -1073,9 +1072,8 @@ Public Class calibrateUserControl
         Dim dlg As New frmCustomLoadProfile
         If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
             ClearLoads(False)
-            Dim steps As List(Of Double) = dlg.LoadSteps
             Dim idx As UInt16 = 0
-            For Each s As Double In steps
+            For Each s As Double In dlg.LoadSteps
                 ' Steps beyond the number of rows are dropped.
                 If idx < _txtLoad.Length Then
                     Me.AppliedLoad(idx) = CType(s, String)
