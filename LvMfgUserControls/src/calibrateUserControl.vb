@@ -457,9 +457,9 @@ Public Class calibrateUserControl
         txt.SelectAll()
     End Sub
     Private Sub _txtLoadKeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        ' Filters single keystrokes only. Character 8 is Backspace. The order and count of '-' and
+        ' Filters single keystrokes only; Backspace passes too. The order and count of '-' and
         ' '.' are not checked, so _cmdReadClick still tests IsNumeric.
-        If InStr("-.0123456789", e.KeyChar) > 0 OrElse Asc(e.KeyChar) = 8 Then
+        If InStr("-.0123456789", e.KeyChar) > 0 OrElse e.KeyChar = ControlChars.Back Then
             e.Handled = False
         Else
             e.Handled = True
