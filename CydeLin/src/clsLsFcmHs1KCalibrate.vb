@@ -72,7 +72,7 @@ Public Class clsLsFcmHs1KCalibrate
     Public Sub New(ByVal comPort As String, ByVal baudrate As UInteger, ByVal model As clsLsDevice.Enum_LsDevice, ByVal vidpid As String)
 
         MyBase.New(comPort, baudrate, model, vidpid)
-        Dim section As String
+        Dim resp As String
         Dim ini As LvIniFile = New LvIniFile
 
         _sensorId = SensorId
@@ -89,41 +89,41 @@ Public Class clsLsFcmHs1KCalibrate
             ' synchronously.
             thisPort.ReceivedBytesThreshold = 1000
             SerialPortSlowWrite("MODEL" & vbCr)
-            section = thisPort.ReadTo(vbCr).Trim
+            resp = thisPort.ReadTo(vbCr).Trim
             thisPort.DiscardInBuffer()
             ' "1K" is tested first, so a reply that also contains DI-1000 maps to DI-1000HS-1K.
             ' Any other reply, including an empty one, maps to DI-100.
-            If (section.Contains("1K")) Then
+            If (resp.Contains("1K")) Then
                 _subModel = "DI-1000HS-1K"
-            ElseIf (section.Contains("DI-1000")) Then
+            ElseIf (resp.Contains("DI-1000")) Then
                 _subModel = "DI-1000"
             Else
                 _subModel = "DI-100"
             End If
 
             SerialPortSlowWrite("ID" & vbCr)
-            section = thisPort.ReadTo(vbCr).Trim
+            resp = thisPort.ReadTo(vbCr).Trim
             thisPort.DiscardInBuffer()
 
             ' An empty reply, or one starting with "??", is recorded as "Unknown".
-            If (Len(section) = 0) OrElse section.StartsWith("??") Then
+            If (Len(resp) = 0) OrElse resp.StartsWith("??") Then
                 serialNo_ = "Unknown"
             Else
-                serialNo_ = section
+                serialNo_ = resp
             End If
 
             SerialPortSlowWrite("UNITS" & vbCr)
-            section = thisPort.ReadTo(vbCr).Trim
+            resp = thisPort.ReadTo(vbCr).Trim
             thisPort.DiscardInBuffer()
-            calibratedUnits = section
+            calibratedUnits = resp
 
             SerialPortSlowWrite("LC" & vbCr)
-            section = thisPort.ReadTo(vbCr).Trim
+            resp = thisPort.ReadTo(vbCr).Trim
             thisPort.DiscardInBuffer()
             ' Val returns 0 for a non-numeric reply. Capacity multiplies into the mV/V result, so
             ' zero or negative values are replaced with 1.
-            If Val(section) > 0 Then
-                _loadCapacity = Val(section)
+            If Val(resp) > 0 Then
+                _loadCapacity = Val(resp)
             Else
                 _loadCapacity = 1
             End If
@@ -228,29 +228,29 @@ Public Class clsLsFcmHs1KCalibrate
         isPortAlive_ = True
         Select Case _queryType
             Case ENUM_QUERY_TYPE.load
-                Dim section As String
+                Dim resp As String
 
                 Try
                     ' Reads one line and discards everything after it, so readings that arrived in
                     ' between are dropped rather than queued.
-                    section = thisPort.ReadTo(vbLf)
+                    resp = thisPort.ReadTo(vbLf)
                     thisPort.DiscardInBuffer()
-                    section = section.Trim
+                    resp = resp.Trim
 
-                    If section.Length = 0 Then
+                    If resp.Length = 0 Then
                         Return
                     End If
 
-                    If section.Contains("Tared") Then
+                    If resp.Contains("Tared") Then
                         Return
                     End If
 
                     ' The letter A is a delimiter as well as whitespace. Only the first token is
                     ' used as the weight.
-                    Dim del As String() = section.Split(delimiters, StringSplitOptions.RemoveEmptyEntries)
+                    Dim fields As String() = resp.Split(delimiters, StringSplitOptions.RemoveEmptyEntries)
 
                     dataPacket_.timeStamp = _startTime.AddMilliseconds(_timeStampStopwatch.ElapsedMilliseconds)
-                    dataPacket_.w = Val(del(0))
+                    dataPacket_.w = Val(fields(0))
 
                     ' lockObject is Shared, so WData_Received handlers run one at a time across
                     ' all instances. They run on the serial port's event thread, not on the UI
@@ -321,12 +321,12 @@ Public Class clsLsFcmHs1KCalibrate
                 Catch
                 End Try
                 CreateThisPort()
-                GoTo D1
+                GoTo OpenLoop
             End Try
             Exit Sub
         End If
 
-D1:     Do
+OpenLoop: Do
             Try
                 thisPort.Open()
                 FlushThisPort()
@@ -345,14 +345,14 @@ D1:     Do
                 thisPort.Open()
                 FlushThisPort()
             Catch ex As Exception
-                GoTo D2
+                GoTo AskRetry
             End Try
 
             Exit Sub
 
 ' OkCancel (1) Or YesNo (4) equals 5, which is the Retry/Cancel button set. Retry repeats the
 ' loop. Cancel (vbCancel = 2) ends it and throws.
-D2:         res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, MsgBoxStyle.Question Or MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo)
+AskRetry:   res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, MsgBoxStyle.Question Or MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo)
         Loop Until res = vbCancel
 
         Throw New Exception("Error opening " & thisPort.PortName)
@@ -418,7 +418,7 @@ D2:         res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, Ms
         Next
         If discardOutput Then
             System.Threading.Thread.Sleep(500)
-            Dim x As String = thisPort.ReadExisting
+            Dim dump As String = thisPort.ReadExisting
         End If
     End Sub
 
@@ -622,7 +622,7 @@ D2:         res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, Ms
 
 
     Public Function ReadO0S1() As Double
-        Dim section As String = String.Empty
+        Dim resp As String = String.Empty
         Dim reading As Double
         Dim substr As String()
         _queryType = ENUM_QUERY_TYPE.none
@@ -643,9 +643,9 @@ D2:         res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, Ms
 
                 Do
 
-                    section = .ReadTo(vbCr).Trim
+                    resp = .ReadTo(vbCr).Trim
                     .DiscardInBuffer()
-                    substr = section.Split(delimiters, StringSplitOptions.RemoveEmptyEntries)
+                    substr = resp.Split(delimiters, StringSplitOptions.RemoveEmptyEntries)
 
                     If substr.Length < 1 Then
                         ' An empty reply asks again, so the next read has a reply to wait for.
@@ -688,30 +688,30 @@ D2:         res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, Ms
 
     Public Function CalibrateAndBurn(ByVal load() As Double, ByVal gain As UInt32, ByVal counts() As Int64, ByRef mVoltPerVolt As Double, ByVal loaddirection As Enum_LOAD_DIRECTION, ByVal doNotBurn As Boolean) As Boolean
         Dim MaxCounts As Int64
-        Dim eFs, ConvergedVoltage As Double
+        Dim lsb, vref As Double
 
         ' Option Compare Text makes this comparison case-insensitive. Only the exact DI-100 model
         ' takes this branch. DI-1000 and DI-1000HS-1K both use the branch below.
         If _subModel = "DI-100" Then
-            ConvergedVoltage = 3.51
+            vref = 3.51
             gain = 68
             MaxCounts = &HFFFFF
-            ' eFs is the input voltage per ADC count. For DI-100: 3.51 / 2 / 68 / 1048575 ≈
+            ' lsb is the input voltage per ADC count. For DI-100: 3.51 / 2 / 68 / 1048575 ≈
             ' 2.461e-8 V per count. The gain argument is ByVal, so overwriting it with 68 here
             ' does not reach the caller.
-            eFs = ConvergedVoltage / 2 / gain / MaxCounts
+            lsb = vref / 2 / gain / MaxCounts
             ' Worked example: a count difference of 100000, capacity 1000 and a load difference of
             ' 500 give 2.461e-8 * 1000 * 100000 * 1000 / 500 / 3.51 ≈ 1.40 mV/V. load and counts
             ' need at least two entries. Equal loads give a Double division by zero, which yields
             ' Infinity or NaN rather than an exception.
-            mVoltPerVolt = eFs * 1000 * (counts(1) - counts(0)) * _loadCapacity / (load(1) - load(0)) / ConvergedVoltage
+            mVoltPerVolt = lsb * 1000 * (counts(1) - counts(0)) * _loadCapacity / (load(1) - load(0)) / vref
         Else
-            ConvergedVoltage = 5.05
+            vref = 5.05
             MaxCounts = 16777216
-            eFs = ConvergedVoltage / 2 / gain / MaxCounts
+            lsb = vref / 2 / gain / MaxCounts
             ' Other models use 2^24 counts and the caller's gain, and carry an extra factor of 2
             ' compared with the DI-100 formula.
-            mVoltPerVolt = eFs * 1000 * (counts(1) - counts(0)) * _loadCapacity * 2 / (load(1) - load(0)) / ConvergedVoltage
+            mVoltPerVolt = lsb * 1000 * (counts(1) - counts(0)) * _loadCapacity * 2 / (load(1) - load(0)) / vref
         End If
 
 

@@ -28,7 +28,7 @@ Public Class frmFcmCubicCal
 
     End Sub
 
-    Private Sub frmFcmCalibrate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmFcmCubicCal_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Hourglass.Show()
         Dim sensor As clsLsDevice
         For Each sensor In gLsDevices_
@@ -89,15 +89,15 @@ Public Class frmFcmCubicCal
         txtFirmware.Clear()
         txtFirmware.Refresh()
         _sensor.BurnSs1(txtId.Text.Trim)
-        Dim MVOLTPERV As Double = Val(txtmvolt.Text.Trim)
-        If MVOLTPERV = 0.0 Then
+        Dim mv As Double = Val(txtmvolt.Text.Trim)
+        If mv = 0.0 Then
             FlashControl(txtmvolt)
             Exit Sub
         End If
         _sensor.BurnUnitsAndCapacity(cmbUnits.Text, Val(txtCapacity.Text))
-        _sensor.CalibrateAndBurn(MVOLTPERV)
+        _sensor.CalibrateAndBurn(mv)
         txtFirmware.Text = _sensor.ReadFirmwareSettings()
-        txtmVoltcal.Text = MVOLTPERV.ToString("0.0000")
+        txtmVoltcal.Text = mv.ToString("0.0000")
         My.Computer.Audio.PlaySystemSound(System.Media.SystemSounds.Asterisk)
         Hourglass.Release(False)
 

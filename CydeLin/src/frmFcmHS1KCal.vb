@@ -28,7 +28,7 @@ Public Class frmFcmHS1KCal
 
     End Sub
 
-    Private Sub frmFcmCalibrate_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmFcmHS1KCal_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Hourglass.Show()
 
         ' Get all FCM's 
@@ -67,12 +67,12 @@ Public Class frmFcmHS1KCal
     Private Sub cmbPort_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbPort.SelectedIndexChanged
 
         ' Find the sensor selected
-        Dim node As String
-        node = cmbPort.Text
+        Dim portName As String
+        portName = cmbPort.Text
 
         ' GetSensor object. Attach data handler
         If _sensor IsNot Nothing Then RemoveHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
-        _sensor = CType(gLsDevices_.Find(node), clsLsFcmHs1KCalibrate)
+        _sensor = CType(gLsDevices_.Find(portName), clsLsFcmHs1KCalibrate)
 
         AddHandler _sensor.WData_Received, AddressOf Sensor_DataReceived
 
