@@ -189,10 +189,10 @@ Public Class clsLsFcmHs1KCalibrate
                     _startTime = System.DateTime.Now
                     _timeStampStopwatch.Restart()
                 Case ENUM_QUERY_TYPE.hardwareTare
-                    Dim ttype As Int32 = _queryType
+                    Dim ttype As ENUM_QUERY_TYPE = _queryType
                     ' _queryType is cleared while the tare command is sent, so the handler does
                     ' not treat the reply as a reading. The previous mode is restored afterwards.
-                    _queryType = 0
+                    _queryType = ENUM_QUERY_TYPE.none
                     dataPacket_.peak = -1000000
                     dataPacket_.low = 1000000
                     FlushThisPort()
@@ -350,9 +350,8 @@ OpenLoop: Do
 
             Exit Sub
 
-' OkCancel (1) Or YesNo (4) equals 5, which is the Retry/Cancel button set. Retry repeats the
-' loop. Cancel (vbCancel = 2) ends it and throws.
-AskRetry:   res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, MsgBoxStyle.Question Or MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo)
+' Retry repeats the loop. Cancel (vbCancel = 2) ends it and throws.
+AskRetry:   res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, MsgBoxStyle.Question Or MsgBoxStyle.RetryCancel)
         Loop Until res = vbCancel
 
         Throw New Exception("Error opening " & thisPort.PortName)
