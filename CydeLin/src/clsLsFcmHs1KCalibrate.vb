@@ -631,8 +631,8 @@ AskRetry:   res = MsgBox("Error opening " & thisPort.PortName & vbCrLf & str, Ms
             TryOpen()
 
             With thisPort
-                ' Same purpose: the loop below reads replies itself, so DataReceived must stay
-                ' quiet.
+                ' A high threshold keeps DataReceived quiet while the loop below reads replies
+                ' itself.
                 .ReceivedBytesThreshold = 30000
                 .DiscardInBuffer()
 
