@@ -457,7 +457,7 @@ Public Class clsCalDataSet
     If nPoint >= 2 Then
       ' Uses the highest order whose point minimum is met: cubic from 4 points, quadratic from 3,
       ' else linear.
-      Dim zeroCc As Double = 0
+      Dim zeroLoad As Double = 0
 
       For j As Integer = 0 To nPoint - 1
         If nPoint >= 4 Then
@@ -471,12 +471,12 @@ Public Class clsCalDataSet
         ' Values are offset so point 0 reads 0. Fitted 10, 60, 110 become 0, 50, 100.
         If j = 0 Then
 
-          zeroCc = Me.wSoftware(j)
+          zeroLoad = Me.wSoftware(j)
           _wSoftware(j) = 0
 
         Else
 
-          _wSoftware(j) -= zeroCc
+          _wSoftware(j) -= zeroLoad
 
         End If
       Next j
@@ -590,10 +590,10 @@ Public Class clsCalDataSet
         cd.RunNo = 1
 
         iniFile.Section = section
-        Dim _dateTimeString As String = iniFile.GetString("DateTime", "")
+        Dim dateTimeString As String = iniFile.GetString("DateTime", "")
         ' A missing or unreadable date falls back to the load time.
-        If IsDate(_dateTimeString) Then
-          cd.CalDate = CDate(_dateTimeString)
+        If IsDate(dateTimeString) Then
+          cd.CalDate = CDate(dateTimeString)
         Else
           cd.CalDate = Now
         End If

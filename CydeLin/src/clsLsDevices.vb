@@ -461,7 +461,7 @@ Public Class clsLsDevices
         Next
     End Sub
 
-    Private Sub SimplyEnumerareSerialPorts()
+    Private Sub SimplyEnumerateSerialPorts()
     End Sub
 
     ''' <summary>

@@ -128,7 +128,7 @@ Public Class frmCustomeriLoadCal
         p.Controls.AddRange(items)
         parent.Controls.Add(p)
     End Sub
-    Private Function Param(parent As Control, caption As String, boxes As Integer, action As String, handler As Action) As TextBox()
+    Private Function Param(parent As Control, caption As String, boxes As Integer, buttonText As String, handler As Action) As TextBox()
         Dim t(boxes - 1) As TextBox
         Dim items As New List(Of Control) From {Lbl(caption)}
         items(0).MinimumSize = New Size(100, 0)
@@ -136,7 +136,7 @@ Public Class frmCustomeriLoadCal
             t(i) = Box(0, "0")
             items.Add(t(i))
         Next
-        items.Add(Btn(action, Sub(s, e) handler()))
+        items.Add(Btn(buttonText, Sub(s, e) handler()))
         Row(parent, items.ToArray)
         Return t
     End Function

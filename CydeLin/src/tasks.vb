@@ -4,7 +4,7 @@ Public Class CalSheetData
     Public isVerificationRun As Boolean = True
     Public isVoltageCal As Boolean = False
     Public isMvoltCal As Boolean = False
-    Public wSofware As Double()
+    Public wSoftware As Double()
     Public capacity As Double
     Public comments As String = String.Empty
     Public capacityUnits As String
