@@ -8,8 +8,8 @@ Public Class clsLsDq4000
 	''' <summary>
 	''' Adds nothing to the base class; every argument passes straight through.
 	''' </summary>
-	public Sub New(ByVal comPort as String, Byval baudrate as uInt32, model As clsLsDevice.Enum_LsDevice, vidpid As String)
-		MyBase.new(comPort, baudrate, model, vidpid)
+	Public Sub New(ByVal comPort As String, ByVal baudrate As UInt32, model As clsLsDevice.Enum_LsDevice, vidpid As String)
+		MyBase.New(comPort, baudrate, model, vidpid)
 	End Sub
 	
 End Class

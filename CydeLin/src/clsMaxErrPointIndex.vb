@@ -3,7 +3,7 @@ Public Class clsMaxErrPointIndex
 
     Private _maxErrRow As UShort = 0
 
-    Public Sub AddPoint(ByVal pointIndex As UShort, ByVal errValue As double)
+    Public Sub AddPoint(ByVal pointIndex As UShort, ByVal errValue As Double)
         ' Compared by magnitude: -3 beats 2. Ties keep the earlier row; all-zero errors leave
         ' row 0.
         If Math.Abs(errValue) > Math.Abs(_maxErr) Then
