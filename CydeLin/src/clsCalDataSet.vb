@@ -637,16 +637,16 @@ Public Class clsCalDataSet
     ' up-only points. Any other value throws.
     Select Case curveFitType
 
-      Case 1
+      Case LvCurveFit.Enum_FIT_TYPE.Linear
         Return _lFitAll.y(cc)
 
-      Case 2
+      Case LvCurveFit.Enum_FIT_TYPE.Quadratic
         Return _qFitAll.y(cc)
 
-      Case 3
+      Case LvCurveFit.Enum_FIT_TYPE.Cubic
         Return _cFitAll.y(cc)
 
-      Case 4
+      Case LvCurveFit.Enum_FIT_TYPE.Pwl
         Return _pwlFit.y(cc)
 
       Case Else

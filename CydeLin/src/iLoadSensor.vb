@@ -1560,10 +1560,9 @@ gotIt:
 
                 If thisPort.IsOpen = False Then
                     Hourglass.ReleaseHourglass(True)
-                    ' OkCancel Or YesNo is style 5, the RetryCancel button set. Retry starts
-                    ' another six open attempts and Cancel throws.
-                    Dim x As Int16 = CShort(MsgBox("Error opening " + thisPort.PortName, _
-                                        MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Question))
+                    ' Retry starts another six open attempts and Cancel throws.
+                    Dim x As MsgBoxResult = MsgBox("Error opening " + thisPort.PortName, _
+                                        MsgBoxStyle.RetryCancel Or MsgBoxStyle.Question)
 
                     If x = MsgBoxResult.Cancel Then Throw New Exception("Error opening " & thisPort.PortName)
                 Else
@@ -1605,7 +1604,7 @@ gotIt:
 
                 Catch ex As Exception
                 End Try
-            Loop While thisPort.IsOpen = True And attempts < 2S
+            Loop While thisPort.IsOpen = True And attempts < MAX_ATTEMPTS
 
 
             'Throw an error if thisPort's not closed.
