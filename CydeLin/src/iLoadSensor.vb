@@ -981,7 +981,7 @@ gotIt:
     Private Sub BurnString(str As String)
         SerialPortSlowWrite(str)
         Thread.Sleep(200)
-        Dim x As String = thisPort.ReadTo(vbLf)
+        thisPort.ReadTo(vbLf)
 
     End Sub
 
@@ -1302,7 +1302,6 @@ gotIt:
     ''' call with "Error reading port.".
     ''' </summary>
     Public Overridable Function ReadO0W1() As Double
-        Dim local As Double
 
         Dim str As String = String.Empty
         Dim temp() As String
@@ -1335,8 +1334,7 @@ gotIt:
 
                         c += 1
                         If c = _readingsToAverage Then
-                            local = w0Avg.Average / 1000.0
-                            Return local
+                            Return w0Avg.Average / 1000.0
                         Else
                             SerialPortSlowWrite(_o0w1)
                         End If
@@ -1358,7 +1356,7 @@ gotIt:
     ''' </summary>
     Private Sub SendCRToPort(Optional ByVal discard As Boolean = True)
         With thisPort
-            Dim rtb As Int16 = CShort(.ReceivedBytesThreshold)
+            Dim rtb As Integer = .ReceivedBytesThreshold
             .ReceivedBytesThreshold = 1000
             .Write(vbCr)
             Thread.Sleep(500)
@@ -1552,7 +1550,7 @@ gotIt:
                         Loop Until thisPort.BytesToRead = 0
                     Catch ex As Exception
                     End Try
-                    attempts += CByte(1)
+                    attempts += 1
                     Thread.Sleep(WTIME)
 
                 Loop Until thisPort.IsOpen Or attempts >= 6
@@ -1586,7 +1584,7 @@ gotIt:
         If thisPort.IsOpen Then
             Do
                 Try
-                    attempts += CShort(1)
+                    attempts += 1S
                     Do
                         thisPort.DiscardInBuffer()
                         Thread.Sleep(200)

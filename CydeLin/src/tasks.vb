@@ -24,7 +24,7 @@ Public Class clsDQ4000
                    channelNo As UInt16)
         MyBase.New(portName, baudRate)
         TryOpen()
-        SerialPortSlowWrite("S" & CUInt(channelNo) & vbCr)
+        SerialPortSlowWrite("S" & channelNo & vbCr)
         ' Consumes the echoed channel-select line up to the newline, so the first query below does
         ' not read it as its answer.
         Dim s As String = thisPort.ReadTo(vbLf)
