@@ -279,7 +279,7 @@ Public Class clsLsDevices
     '----------------------
     '-- note that this method does not actually test the com port, but rather reads the registry and tests the port str.
     Private Sub DetectFtdiWidgetType(ByVal portName As String, ByRef baudRate As UInteger, ByRef comPortType As clsLsDevice.Enum_LsDevice)
-        ' Despite its name, this opens the port at each rate in turn and asks for the model.
+        ' Despite the note above, this opens the port at each rate in turn and asks for the model.
         ' It stops at the first rate whose reply is recognised. With no match, baudRate is
         ' left at 230400 and the type stays Unknown. Each rate costs at least 2 s of sleeps
         ' plus up to 1 s of read timeout.
